@@ -33,7 +33,7 @@ Public Class FrmAboutSupport
 
                     Dim Rtn As MsgBoxResult = MsgBox("現在の編集内容をファイルに保存しますか", MsgBoxStyle.YesNoCancel, "終了の確認")
                     If Rtn = MsgBoxResult.Yes Then
-                        mdi2020.menuSaveAs_Click(mdi2020.menuSaveAs, New EventArgs)
+                        MdiParentForm.Instance.menuSaveAs_Click(MdiParentForm.Instance.menuSaveAs, New EventArgs)
                     ElseIf Rtn = MsgBoxResult.Cancel Then
                         ' Cancel abandons the release, while No goes on without saving.
                         Exit Sub

@@ -38,7 +38,7 @@ Partial Module MainAndSub
         Call Meform.BringToFront()
         ReserveFlagTwo = False
     End Sub
-    Sub sfrmPaintCRLT(ByRef jyuCRLT As Define2.TblAllJYUGYO)
+    Sub sfrmPaintCRLT(ByRef jyuCRLT As Define.TblAllJYUGYO)
         Dim mform As Object
         Dim i As Integer
         Dim o As Integer

@@ -168,8 +168,8 @@ Partial Module MainAndSub
             End
         End If
 
-        ' subInitTBL runs on its own thread while resources load below. Nothing here waits for it
-        ' to finish.
+        ' subInitTBL runs on its own thread while resources load below, and is waited for before a
+        ' file is read into the tables it resets.
         ithread = New Threading.Thread(AddressOf subInitTBL)
         ithread.Start()
 
@@ -185,6 +185,7 @@ Partial Module MainAndSub
 
         PictIcnDrg = New Cursor(My.Resources._2003point2.Handle)
         PictIcnMou = Cursors.Default
+        ithread.Join()
 
         Try
             TenaAflg = 0
@@ -329,6 +330,8 @@ Partial Module MainAndSub
 
         Catch ex As Exception
 
+        Finally
+            Application.Run(MdiParentForm.Instance)
         End Try
 
 
