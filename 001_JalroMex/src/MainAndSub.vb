@@ -216,70 +216,14 @@ Partial Module MainAndSub
                     If arguments(1) IsNot Nothing Then
                         If arguments(1) <> "" Then
 
-                            ffname = Trim(arguments(1).Replace("""", "").Trim)
-
-
-                            '引数にファイル名が与えられた場合の処理
-
-                            If Left(ffname, 1) = """" Then
-                                ' The leading quote becomes a space, which the Trim below removes.
-                                Mid(ffname, 1, 1) = " "
-                            End If
-                            If Right(ffname, 1) = """" Then
-                                ffname = Left(ffname, Len(ffname) - 1)
-                            End If
-                            ffname = Trim(ffname)
-
-                            If FileExists(ffname) Then
-
-                                Call SeparatePathAndFile(Trim$(ffname), gstrDataPathName, gstrDataFileName)
-                                gstrDESTPATH = Trim$(ffname)
-                                ' New-format files end in "ide" or "idex", compared without case.
-                                If VB.LCase(Right$(Trim$(gstrDataFileName), 3)) = "ide" OrElse VB.LCase(Right$(Trim$(gstrDataFileName), 4)) = "idex" Then
-
-                                    ' On failure, this returns before the edition menus are set
-                                    ' and before the main form is made visible.
-                                    If funGetIdeFile(gstrDESTPATH) = 0 Then
-                                        MdiParentForm.Instance.Text = "さくらのＡＩ時間割 2023 Pro 体験版　" & gstrDataFileName
-                                        Call subPutRecentFiles(gstrDataPathName & gstrDataFileName)
-                                    Else
-                                        MdiParentForm.Instance.Text = "さくらのＡＩ時間割 2023 Pro 体験版　" & gstrDataFileName & "（エラー）"
-                                        gstrDESTPATH = ""
-                                        gintModeFLG = 0
-                                        Call subMenuSET()
-                                        Exit Sub
-                                    End If
-
-                                Else
-                                    If subGetiddFILE(gstrDESTPATH, "HCLTSJ") = 0 Then
-                                        ' Only the shown name changes, e.g. "abc.idd" becomes
-                                        ' "abc.ide". gstrDESTPATH still points to the file that
-                                        ' was read.
-                                        Mid$(gstrDataFileName, Len(gstrDataFileName), 1) = "e"
-                                        MdiParentForm.Instance.Text = "さくらのＡＩ時間割 2023 Pro 体験版　" & gstrDataFileName
-                                        MsgBox("このデータを新たに保存する際には、新しいファイル形式で保存されます。", , "確認")
-                                    End If
-                                    ' This is set whether or not the old-format read succeeded.
-                                    gintUpdateFlg = 1
-                                End If
-
-                                If gstrDESTPATH = "" Then
-                                    gstrDataFileName = ""
-                                Else
-                                    Call SetREPandTena()
-                                End If
-                            End If
+                            ' On failure, this returns before the edition menus are set
+                            ' and before the main form is made visible.
+                            If fintOpenFile(arguments(1)) <> 0 Then Exit Sub
                         End If
                     End If
                 End If
             End If
 
-            ' InStr returns the match position, and any nonzero position counts as True. A backup
-            ' file is sent straight to Save As.
-            If InStr(gstrDataFileName, "自動バックアップ.ide") Then
-                MsgBox("自動バックアップファイルを開きました。名前を変えて保存して下さい", MsgBoxStyle.Critical, "保存して下さい")
-                Call MdiParentForm.Instance.menuSaveAs_Click(MdiParentForm.Instance, New System.EventArgs())
-            End If
 
             Call PrintSettings.subGetReg(0)
             ' gintUsers = 1 hides the same fifteen menu items that the Else branch shows.
@@ -336,6 +280,71 @@ Partial Module MainAndSub
 
 
     End Sub
+
+    '時間割ファイルを開いて表示する（コマンドライン、最近使ったファイル、起動フォーム）。開けないときは0以外
+    Public Function fintOpenFile(ByVal ffname As String) As Integer
+        ffname = Trim(ffname.Replace("""", "").Trim)
+
+
+        '引数にファイル名が与えられた場合の処理
+
+        If Left(ffname, 1) = """" Then
+            ' The leading quote becomes a space, which the Trim below removes.
+            Mid(ffname, 1, 1) = " "
+        End If
+        If Right(ffname, 1) = """" Then
+            ffname = Left(ffname, Len(ffname) - 1)
+        End If
+        ffname = Trim(ffname)
+
+        If FileExists(ffname) Then
+
+            Call SeparatePathAndFile(Trim$(ffname), gstrDataPathName, gstrDataFileName)
+            gstrDESTPATH = Trim$(ffname)
+            ' New-format files end in "ide" or "idex", compared without case.
+            If VB.LCase(Right$(Trim$(gstrDataFileName), 3)) = "ide" OrElse VB.LCase(Right$(Trim$(gstrDataFileName), 4)) = "idex" Then
+
+                ' On failure, 1 is returned at once, so Main returns before the edition menus are
+                ' set and before the main form is made visible.
+                If funGetIdeFile(gstrDESTPATH) = 0 Then
+                    MdiParentForm.Instance.Text = "さくらのＡＩ時間割 2023 Pro 体験版　" & gstrDataFileName
+                    Call subPutRecentFiles(gstrDataPathName & gstrDataFileName)
+                Else
+                    MdiParentForm.Instance.Text = "さくらのＡＩ時間割 2023 Pro 体験版　" & gstrDataFileName & "（エラー）"
+                    gstrDESTPATH = ""
+                    gintModeFLG = 0
+                    Call subMenuSET()
+                    Return 1
+                End If
+
+            Else
+                If subGetiddFILE(gstrDESTPATH, "HCLTSJ") = 0 Then
+                    ' Only the shown name changes, e.g. "abc.idd" becomes
+                    ' "abc.ide". gstrDESTPATH still points to the file that
+                    ' was read.
+                    Mid$(gstrDataFileName, Len(gstrDataFileName), 1) = "e"
+                    MdiParentForm.Instance.Text = "さくらのＡＩ時間割 2023 Pro 体験版　" & gstrDataFileName
+                    MsgBox("このデータを新たに保存する際には、新しいファイル形式で保存されます。", , "確認")
+                End If
+                ' This is set whether or not the old-format read succeeded.
+                gintUpdateFlg = 1
+            End If
+
+            If gstrDESTPATH = "" Then
+                gstrDataFileName = ""
+            Else
+                Call SetREPandTena()
+            End If
+        End If
+
+        ' InStr returns the match position, and any nonzero position counts as True. A backup
+        ' file is sent straight to Save As.
+        If InStr(gstrDataFileName, "自動バックアップ.ide") Then
+            MsgBox("自動バックアップファイルを開きました。名前を変えて保存して下さい", MsgBoxStyle.Critical, "保存して下さい")
+            Call MdiParentForm.Instance.menuSaveAs_Click(MdiParentForm.Instance, New System.EventArgs())
+        End If
+        Return 0
+    End Function
 
     Public Sub SetREPandTena()
 

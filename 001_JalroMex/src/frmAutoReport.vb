@@ -16,7 +16,22 @@ Public Class frmAutoReport
         End Get
     End Property
 
+    Friend lblReport As New Label
+
+    Public Sub New()
+        lblReport.Dock = DockStyle.Fill
+        lblReport.Font = New Font(lblReport.Font.FontFamily, 12)
+        Controls.Add(lblReport)
+        MdiParent = MdiParentForm.Instance
+        ClientSize = New Size(320, 120)
+        Name = "frmAutoReport"
+        Text = "配置の報告"
+    End Sub
+
+    '配置したコマ数と残りのコマ数を表示する
     Public Sub frmAutoReport_Paint(ByVal eventSender As Object)
-        Throw New NotImplementedException
+        lblReport.Text = "全コマ数　" & gintKOMA & vbCrLf &
+                         "配置済み　" & (gintKOMA - gintNOKORI) & vbCrLf &
+                         "残り　　　" & gintNOKORI
     End Sub
 End Class

@@ -15,6 +15,24 @@ Public Class frmKidou
             Return _instance
         End Get
     End Property
+
+    Friend WithEvents cmdOpen As New Button
+
+    Public Sub New()
+        cmdOpen.Text = "時間割データファイルを開く..."
+        cmdOpen.Dock = DockStyle.Fill
+        Controls.Add(cmdOpen)
+        ClientSize = New Size(320, 80)
+        Name = "frmKidou"
+        Text = "さくらのＡＩ時間割 2023 Pro 体験版"
+    End Sub
+
+    Private Sub cmdOpen_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles cmdOpen.Click
+        Dim strFile As String = fstrGetPathName(3, "")
+        If strFile = "" Then Exit Sub
+        Close()
+        Call fintOpenFile(strFile)
+    End Sub
 End Class
 
 Public Class frmKidouSP
