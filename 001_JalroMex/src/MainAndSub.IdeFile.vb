@@ -56,10 +56,10 @@ Partial Module MainAndSub
             WriteLine(k, "IDEX", GintFileState, gintDay, gintHour, gintClass, gintRoom, gintLesson, gintTeach, LastSessionIndex, ChoiceCount)
             WriteLine(k, fstriNMComp(gintKihon.NumberMatrix))
             For i = 1 To gintDay
-                WriteLine(k, gstrDay(i))
+                WriteLine(k, gstrDay(i) & "")
             Next i
             For i = 1 To gintHour
-                WriteLine(k, gstrHour(i))
+                WriteLine(k, gstrHour(i) & "")
             Next i
             subPutCLTR(k, "CDATA:", Class_Renamed, gintClass)
             subPutCLTR(k, "RDATA:", Room, gintRoom)
@@ -81,8 +81,8 @@ Partial Module MainAndSub
         WriteLine(k, strMark)
         For i As Integer = 0 To n
             With tb(i)
-                WriteLine(k, .strName, .strName1, .strName2, .intNum, .intRoom, .intLEN, .lngColor, .strZoku1, .strZoku2, .strZoku3,
-                          .strZoku4, .strZoku5, .strZoku6, .strsCHOOL, fstriNMComp(.iOPT.NumberMatrix), .intSpecialP, .int2PerDay,
+                WriteLine(k, .strName & "", .strName1 & "", .strName2 & "", .intNum, .intRoom, .intLEN, .lngColor, .strZoku1 & "", .strZoku2 & "",
+                          .strZoku3 & "", .strZoku4 & "", .strZoku5 & "", .strZoku6 & "", .strsCHOOL & "", fstriNMComp(.iOPT.NumberMatrix), .intSpecialP, .int2PerDay,
                           .optRENZOK, .opt1JKN, .optMAX, .optRENs, .optRENBRK, .optNJKN, .opt1JKin, .optGOZEN, .optONAJ,
                           .optTCLSRen, .optSameGakunen, .optSameSchool)
             End With
@@ -120,9 +120,9 @@ Partial Module MainAndSub
                 .Initialize()
                 strDays = ""
                 If .AvailableDays IsNot Nothing Then strDays = Join(Array.ConvertAll(.AvailableDays, Function(v) CStr(v)))
-                WriteLine(k, .strName, .strName1, .strName2, .intNum, .numMAX, .intCRLTMAX, .intSpecialP, strDays)
+                WriteLine(k, .strName & "", .strName1 & "", .strName2 & "", .intNum, .numMAX, .intCRLTMAX, .intSpecialP, strDays)
                 For j = 0 To .intCRLTMAX
-                    WriteLine(k, .CRLT(j).intC, .CRLT(j).intR, .CRLT(j).intL, .CRLT(j).intT, .CRLT(j).intSQ, CStr(.CRLT(j).jFlg))
+                    WriteLine(k, .CRLT(j).intC, .CRLT(j).intR, .CRLT(j).intL, .CRLT(j).intT, .CRLT(j).intSQ, CStr(.CRLT(j).jFlg) & "")
                 Next j
                 For j = 1 To .numMAX
                     WriteLine(k, .intNKJH(j).intNum, .intNKJH(j).intKnum, .intNKJH(j).intJnum, .intNKJH(j).intHOPT, .intDnum(j), .intHnum(j))
