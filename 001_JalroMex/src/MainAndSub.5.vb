@@ -76,6 +76,8 @@ Ra:
         For Each l As Form In Application.OpenForms
             If MdiParentForm.Instance IsNot l Then
                 If l.Visible Then
+                    ' Mono ignores Close on a disabled form, which would restart this scan forever.
+                    l.Enabled = True
                     l.Close()
                     Application.DoEvents()
                     GoTo Ra

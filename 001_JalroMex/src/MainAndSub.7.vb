@@ -228,7 +228,7 @@ Partial Module MainAndSub
 
             ' A return of -2 leaves the entry as is, and -1 initializes it. A return of 0 removes
             ' it and lowers ChoiceCount, and a positive value only passes it to sItteS.
-            ret = SenList(i).RemoveCRLT(CRLT)
+            ret = SenList(idx).RemoveCRLT(CRLT)
             If ret = -2 Then
                 Continue For
             End If

@@ -24,6 +24,7 @@ Public Class fmLOG
         Text1.Dock = DockStyle.Fill
         Controls.Add(Text1)
         Name = "fmLOG"
+        MdiParent = MdiParentForm.Instance
         Text = "ログ"
     End Sub
 End Class

@@ -1,0 +1,412 @@
+' Engine (issue 3): placing, counting, editing and renumbering timetable data (J12, J13, J17-J27).
+Public Class EngineTests
+
+    ' 5 days x 6 hours; classes and rooms 1-3 (１年１..１年３); lessons 数学, ＬＨＲ; teachers 佐藤, 鈴木, 田中.
+    Private Shared Sub Build()
+        gintDay = 5 : gintHour = 6
+        gintKihon.Initialize()
+        For d = 1 To 5
+            For h = 1 To 6
+                gintKihon.NumberMatrix(d, h) = 1
+            Next
+        Next
+        subInitTBL()
+        ItteModosi.gintItteFLG = 1
+        gSPFlg = 0 : gSPFlg2 = 0 : BackFLG = 0
+        subMakeClassRoom(1, 3, "年", 1, 1, False)
+        AddRec(Lesson, gintLesson, "数学")
+        AddRec(Lesson, gintLesson, "ＬＨＲ")
+        AddRec(Teach, gintTeach, "佐藤")
+        AddRec(Teach, gintTeach, "鈴木")
+        AddRec(Teach, gintTeach, "田中")
+    End Sub
+
+    Private Shared Sub AddRec(ByRef tb() As tblClass, ByRef cnt As Integer, ByVal name As String)
+        cnt += 1
+        ReDim Preserve tb(cnt)
+        tb(cnt).Initialize()
+        tb(cnt).intNum = cnt
+        tb(cnt).strName = name
+    End Sub
+
+    ' A session of n unplaced ordinary periods.
+    Private Shared Function AddJ(ByVal c As Integer, ByVal r As Integer, ByVal l As Integer, ByVal t As Integer, ByVal n As Integer) As Integer
+        LastSessionIndex += 1
+        ReDim Preserve Sessions(LastSessionIndex + 1)
+        InitTbJYUGYO(Sessions)
+        Sessions(LastSessionIndex).intNum = LastSessionIndex
+        Sessions(LastSessionIndex).CRLT(0) = New tblCRLT With {.intC = c, .intR = r, .intL = l, .intT = t}
+        Sessions(LastSessionIndex).numMAX = n
+        For m = 1 To n
+            Sessions(LastSessionIndex).intNKJH(m) = New tblNKJH With {.intKnum = m, .intJnum = m, .intHOPT = 10}
+        Next
+        Return LastSessionIndex
+    End Function
+
+    ' An elective of n periods; rows are groups of class, room, lesson, teacher taking part in every period.
+    Private Shared Function AddS(ByVal n As Integer, ParamArray crlt() As Integer) As Integer
+        ChoiceCount += 1
+        ReDim Preserve Sentaku(ChoiceCount + 1)
+        InitTbGOUDO(Sentaku)
+        Sentaku(ChoiceCount).intNum = ChoiceCount
+        Sentaku(ChoiceCount).strName = "選択" & ChoiceCount
+        Sentaku(ChoiceCount).intCRLTMAX = crlt.Length \ 4
+        For r = 1 To crlt.Length \ 4
+            Sentaku(ChoiceCount).CRLT(r) = New tblCRLT With {.intC = crlt(4 * r - 4), .intR = crlt(4 * r - 3), .intL = crlt(4 * r - 2), .intT = crlt(4 * r - 1), .jFlg = New String("○"c, n).ToCharArray}
+        Next
+        Sentaku(ChoiceCount).numMAX = n
+        For m = 1 To n
+            Sentaku(ChoiceCount).intNKJH(m) = New tblNKJH With {.intKnum = m, .intJnum = m, .intHOPT = 30}
+        Next
+        Return ChoiceCount
+    End Function
+
+    Private Shared Sub Place(ByRef j As TblAllJYUGYO, ByVal m As Integer, ByVal d As Integer, ByVal h As Integer, Optional ByVal hopt As Integer = -1)
+        j.intDnum(m) = d
+        j.intHnum(m) = h
+        If hopt >= 0 Then j.intNKJH(m).intHOPT = hopt
+    End Sub
+
+    Private Shared Function Cell(ByVal g() As tblIn2020, ByVal n As Integer, ByVal d As Integer, ByVal h As Integer) As tblINDH2020
+        Return g(n).DDHH(d)(h)
+    End Function
+
+    '--- one test per job ---
+
+    ' Names of the open MDI children, once the closes have been handled.
+    Private Shared Function Children() As String
+        For i = 1 To 10
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Next
+        Return String.Join(",", Array.ConvertAll(MdiParentForm.Instance.MdiChildren, Function(x) x.Name))
+    End Function
+
+    <Fact>
+    Public Sub J12_ChildWindowsEnableAndClose()
+        Build()
+        MdiParentForm.Instance.Show()
+        subUNLoadAll()
+        Dim a = frmClassA.Instance, l = fmLOG.Instance, p = PrnSetT.Instance
+        p.MdiParent = MdiParentForm.Instance
+        p.Name = "PrnSetT"
+        a.Show() : l.Show() : p.Show()
+        subEnabledAll(False)
+        Assert.False(a.Enabled Or l.Enabled)
+        sfrmEnableALLnMe(a, True)
+        Assert.True(l.Enabled And p.Enabled)
+        Assert.False(a.Enabled)
+        subEnabledAll(True)
+        Assert.True(a.Enabled)
+        subUNLoadSetteiTOnly()
+        Assert.Equal("frmClassA,fmLOG", Children())
+        subUNLoadWithoutME("fmLOG")
+        Assert.Equal("fmLOG", Children())
+        subUNLoadAllWithOutAI()
+        Assert.Equal("", Children())
+        frmClassA.Instance.Show()
+        subUNLoadAll()
+        Assert.Equal("", Children())
+        Assert.False(ForceCloseAll)
+    End Sub
+
+    <Fact>
+    Public Sub J13_RepaintsReachOpenForms()
+        Build()
+        Dim a = frmClassA.Instance
+        a.Show()
+        sfrmPaintALL()
+        Assert.True(a.Picture1(3).Visible)
+        Assert.NotNull(a.Picture1(3).Image)
+        gintClass = 2
+        sfrmPaintALLnMe(fmLOG.Instance, True)
+        Assert.False(a.Picture1(3).Visible)
+        gintClass = 3
+        a.Hide()
+        FrmTHREAD(a)
+        Assert.False(a.Picture1(3).Visible)
+        a.Close()
+    End Sub
+
+    <Fact>
+    Public Sub J17_MakeClassesAndRooms()
+        Build()
+        subMakeClassRoom(2, 2, "年", 1, 4, False)
+        Assert.Equal(7, gintClass)
+        Assert.Equal(7, gintRoom)
+        Assert.Equal("２年Ａ", Class_Renamed(6).strName)
+        Assert.Equal("2A", Class_Renamed(6).strName2)
+        Assert.Equal("２年", Class_Renamed(6).strZoku1)
+        Assert.Equal(6, Class_Renamed(6).intRoom)
+        subMakeClassRoomTK(0, 1, "年", 1, 0, False, False)
+        Assert.Equal(13, gintClass)
+        Assert.Equal("M１年", Class_Renamed(8).strName)
+        Assert.Equal("高３年", Class_Renamed(13).strZoku1)
+        Assert.Equal("　　高　　　", Class_Renamed(13).strsCHOOL)
+    End Sub
+
+    <Fact>
+    Public Sub J18_Colours()
+        Build()
+        Class_Renamed(3).strZoku1 = ""
+        Lesson(1).strZoku2 = "理科" : Lesson(2).strZoku2 = "理科"
+        AddRec(Lesson, gintLesson, "体育")
+        subColCRset()
+        Assert.Equal(glngNENColor(1), Class_Renamed(1).lngColor)
+        Assert.Equal(glngColorTBL(1), Class_Renamed(3).lngColor)
+        Assert.Equal(glngNENColor(1), Room(2).lngColor)
+        subColLset()
+        Assert.Equal(glngColorTBL(1), Lesson(2).lngColor)
+        Assert.Equal(glngColorTBL(2), Lesson(3).lngColor)
+        subColTset()
+        Assert.Equal(glngColorTBL(1), Teach(1).lngColor)
+        Assert.Equal(glngColorTBL(2), Teach(2).lngColor)
+    End Sub
+
+    <Fact>
+    Public Sub J19_HomeroomTeachersAndTooltips()
+        Build()
+        Teach(1).intRoom = 2 : Teach(3).intRoom = 2
+        sTanninSet(2)
+        Assert.Equal("佐藤、田中", Class_Renamed(2).strZoku3)
+        Assert.Equal("ｸﾗｽ:１年２" & vbCrLf & "担任 佐藤、田中" & vbCrLf & "学校区分 " & vbCrLf & "１年", fstrCCOpt(2))
+        Assert.Equal("", fstrCCOpt(4))
+        Room(1).intLEN = 2
+        Assert.Equal("教室:１年１、同時収容数 2", fstrRROpt(1))
+        Teach(2).optMAX = 4 : Teach(2).optRENBRK = 1 : Teach(2).strZoku4 = "教務"
+        Assert.Equal("先生:鈴木" & vbCrLf & "教務" & vbCrLf & "上限 4時間/日", fstrTTOpt(2))
+    End Sub
+
+    <Fact>
+    Public Sub J20_CopyAndDeleteClass()
+        Build()
+        Dim j1 = AddJ(1, 1, 1, 1, 1), j2 = AddJ(2, 2, 1, 2, 1), j3 = AddJ(3, 3, 1, 3, 1)
+        Place(Sessions(j3), 1, 2, 2)
+        sJSSETALL(False)
+        popCINDEX = 3
+        CopyClass(False)
+        Assert.Equal("１年３", popClass.strName)
+        Assert.Equal(1, popInClass.DDHH(2)(2).IntNumZero)
+        Class_Renamed(3).iOPT.NumberMatrix(1, 1) = 9
+        Assert.Equal(1, popClass.iOPT.NumberMatrix(1, 1))
+        popCINDEX = 2 : gcurPoint = 3
+        DELClass()
+        Assert.Equal(2, gintClass)
+        Assert.Equal(2, gcurPoint)
+        Assert.Equal("１年３", Class_Renamed(2).strName)
+        Assert.Equal(2, Class_Renamed(2).intNum)
+        Assert.Equal(0, Sessions(j2).CRLT(0).intC)
+        Assert.Equal(2, Sessions(j3).CRLT(0).intC)
+        Assert.Equal(j3, Cell(InClass2020, 2, 2, 2).IntNKJH_AR(1).intNum)
+        frmClassA.Instance.Close()
+    End Sub
+
+    <Fact>
+    Public Sub J21_RenumberEveryReference()
+        Build()
+        Dim j1 = AddJ(1, 1, 1, 1, 1), j2 = AddJ(2, 2, 2, 3, 1)
+        Dim s1 = AddS(1, 1, 1, 2, 3)
+        Teach(1).intNum = 3 : Teach(3).intNum = 1
+        ReNumTeach()
+        Assert.Equal(3, Sessions(j1).CRLT(0).intT)
+        Assert.Equal(1, Sessions(j2).CRLT(0).intT)
+        Assert.Equal(1, Sentaku(s1).CRLT(1).intT)
+        Lesson(1).intNum = 2 : Lesson(2).intNum = 1
+        gintOPTKamMAX = 1 : gintOPTKam(1, 1) = -1 : gintOPTKam(2, 1) = 2
+        ReNumLesson()
+        Assert.Equal(2, Sessions(j1).CRLT(0).intL)
+        Assert.Equal(1, Sentaku(s1).CRLT(1).intL)
+        Assert.Equal(-2, gintOPTKam(1, 1))
+        Assert.Equal(1, gintOPTKam(2, 1))
+        Room(1).intNum = 2 : Room(2).intNum = 1 : Class_Renamed(3).intRoom = 5
+        ReNumRoom()
+        Assert.Equal(2, Sessions(j1).CRLT(0).intR)
+        Assert.Equal(2, Class_Renamed(1).intRoom)
+        Assert.Equal(0, Class_Renamed(3).intRoom)
+        Class_Renamed(1).intNum = 3 : Class_Renamed(3).intNum = 1
+        ReNumClass()
+        Assert.Equal(3, Sessions(j1).CRLT(0).intC)
+        Assert.Equal(3, Sentaku(s1).CRLT(1).intC)
+        Place(Sessions(j1), 1, 1, 1) : Place(Sentaku(s1), 1, 4, 4)
+        AddS(1, 2, 2, 2, 2)
+        sJSSETALL(False)
+        Dim w = Sessions(1) : Sessions(1) = Sessions(2) : Sessions(2) = w
+        ReNumJyugyo()
+        Assert.Equal(2, Sessions(2).intNum)
+        Assert.Equal(2, Cell(InClass2020, 3, 1, 1).IntNKJH_AR(1).intNum)
+        w = Sentaku(1) : Sentaku(1) = Sentaku(2) : Sentaku(2) = w
+        ReNumSJyugyo(ChoiceCount)
+        Assert.Equal(2, Sentaku(2).intNum)
+        Assert.Equal(2, Cell(InTeach2020, 1, 4, 4).IntNKJH_AR(1).intNum)
+    End Sub
+
+    <Fact>
+    Public Sub J22_RemoveFromSessionsAndElectives()
+        Build()
+        Dim j1 = AddJ(1, 1, 1, 1, 1), j2 = AddJ(2, 2, 1, 2, 1)
+        AddS(1, 1, 1, 1, 1)
+        Dim s2 = AddS(1, 2, 2, 1, 2, 3, 3, 1, 3)
+        Place(Sentaku(s2), 1, 3, 3)
+        JyugyoEditAt(New tblCRLT With {.intT = 1})
+        Assert.Equal(1, LastSessionIndex)
+        Assert.Equal(2, Sessions(1).CRLT(0).intC)
+        SentakuEditAt(New tblCRLT With {.intC = 1, .intT = 2})
+        Assert.Equal(1, ChoiceCount)
+        Assert.Equal(1, Sentaku(1).intCRLTMAX)
+        Assert.Equal(3, Sentaku(1).CRLT(1).intC)
+        Assert.Equal(1, Cell(InClass2020, 3, 3, 3).IntNumZero)
+        Assert.Equal(0, Cell(InClass2020, 2, 3, 3).IntNumZero)
+        ERASE_BY_CRLT(False, False, False, True)
+        Assert.Equal(0, Sessions(1).CRLT(0).intT)
+        Assert.Equal(2, Sessions(1).CRLT(0).intC)
+        Assert.Equal(0, Sentaku(1).CRLT(1).intT)
+        Assert.Equal(0, Sentaku(1).intDnum(1))
+    End Sub
+
+    <Fact>
+    Public Sub J23_SplitInsertAndHomeroomMove()
+        Build()
+        Dim j1 = AddJ(1, 1, 1, 1, 3)
+        Sessions(j1).intNKJH(3).intJnum = 2
+        Place(Sessions(j1), 2, 1, 1) : Place(Sessions(j1), 3, 1, 2)
+        Dim JJ = j1, Jn = 2
+        Assert.Equal(0, fJSplit(JJ, Jn))
+        Assert.Equal(2, JJ)
+        Assert.Equal(1, Sessions(j1).numMAX)
+        Assert.Equal(2, Sessions(2).numMAX)
+        Assert.Equal(2, Sessions(2).intHnum(2))
+        JJ = 2 : Dim KN = 2
+        Assert.Equal(0, fJSplit2(JJ, KN))
+        Assert.Equal(3, LastSessionIndex)
+        Assert.Equal(2, Sessions(3).intHnum(1))
+        Assert.Equal(1, Sessions(2).numMAX)
+        AddJyuGyoRange({tJYUGYOClones(Sessions(1)), tJYUGYOClones(Sessions(2))}, 4)
+        Assert.Equal(1, Sessions(5).CRLT(0).intC)
+        LastSessionIndex = 5
+        Dim lhr = AddJ(2, 2, 2, 3, 1), lhr1 = AddJ(1, 1, 2, 1, 1)
+        Dim s = AddS(1, 1, 1, 2, 1, 2, 2, 2, 2)
+        sSJTanninCHG(1, 1, 2)
+        Assert.Equal(0, Sessions(lhr1).CRLT(0).intT)
+        Assert.Equal(1, Sessions(lhr).CRLT(0).intT)
+        Assert.Equal(1, Sessions(1).CRLT(0).intT)
+        Assert.Equal(0, Sentaku(s).CRLT(1).intT)
+        Assert.Equal(1, Sentaku(s).CRLT(2).intT)
+    End Sub
+
+    <Fact>
+    Public Sub J24_PlaceCountAndLog()
+        Build()
+        Dim j1 = AddJ(1, 1, 1, 1, 3), j2 = AddJ(2, 2, 1, 0, 1)
+        Place(Sessions(j1), 1, 1, 1) : Place(Sessions(j1), 3, 2, 3, 20)
+        Dim s1 = AddS(1, 1, 3, 1, 2, 2, 3, 2, 3)
+        Place(Sentaku(s1), 1, 3, 2)
+        sJSSETALL(False)
+        Assert.Equal(j1, Cell(InTeach2020, 1, 2, 3).IntNKJH_AR(1).intNum)
+        Assert.Equal(1, Cell(InLesson2020, 1, 1, 1).IntNumZero)
+        Assert.Equal(1, Cell(InRoom2020, 3, 3, 2).IntNumZero)
+        Assert.Equal(30, Cell(InClass2020, 2, 3, 2).IntNKJH_AR(1).intHOPT)
+        Assert.Equal(4, gintKOMA)
+        Assert.Equal(1, gintNOKORI)
+        Assert.Equal(1, AIgogo.NOKORI(0).intNum)
+        Assert.Equal(2, AIgogo.NOKORI(1).intK)
+        sCountKOMA()
+        Assert.Equal(5, gintKOMA)
+        Assert.Equal(2, gintNOKORI)
+        gintLCNT = 0
+        CountTjikan()
+        Assert.Equal(2, Tjikan(1, 1))
+        Assert.Equal(1, Tjikan(3, 2))
+        fmLOG.Instance.Text1.Text = ""
+        sJSoutALL()
+        Assert.Equal(1, AIgogo.errJUGYO)
+        Assert.Equal("先生が未設定(空白)の授業があります（2行目： クラス=１年２：教室=１年２：科目=数学）" & vbCrLf, fmLOG.Instance.Text1.Text)
+        Assert.Equal(0, Sessions(j1).intDnum(1))
+        sJSoutAllZ()
+        Assert.Equal(0, Sessions(j1).numMAX)
+        Assert.Equal(0, Sentaku(s1).numMAX)
+    End Sub
+
+    <Fact>
+    Public Sub J25_LookupsAndSorts()
+        Build()
+        Dim j1 = AddJ(3, 3, 1, 1, 1), j2 = AddJ(1, 1, 2, 2, 1), j3 = AddJ(2, 2, 1, 3, 1)
+        Dim s1 = AddS(1, 1, 1, 1, 2, 2, 2, 2, 2)
+        Place(Sessions(j1), 1, 1, 1) : Place(Sentaku(s1), 1, 1, 2)
+        sJSSETALL(False)
+        SsortNokori(1)
+        Assert.Equal({0, 1, 2}, Array.ConvertAll(AIgogo.NOKORI, Function(x) x.intC))
+        Dim CC = 0, RR = 0, LL = 0, TT = 0, JJ = 0, SS = 0
+        Assert.Equal(1, subiCTNSet(Cell(InClass2020, 3, 1, 1), Nothing, 3, CC, RR, LL, TT, JJ, SS))
+        Assert.Equal(j1, JJ)
+        TT = 2
+        Assert.Equal(1, subiCTNSet(Cell(InTeach2020, 2, 1, 2), Nothing, 1, CC, RR, LL, TT, JJ, SS))
+        Assert.Equal(s1, SS)
+        Dim iCTN(8) As Integer
+        iCTN(1) = 3 : iCTN(2) = 5 : iCTN(3) = 7
+        subiCTNINC(7, iCTN)
+        Assert.Equal({7, 3, 5}, {iCTN(1), iCTN(2), iCTN(3)})
+        Assert.Equal(2, intLLgetin(j2, 10, 1, 1, 1, 0))
+        Assert.Equal(2, intLLgetin(s1, 30, 1, 1, 1, 2))
+        Assert.Equal(2, intCCgetin(s1, 30, 1, 1, 2, 2))
+        gintSSName = 1
+        Assert.Equal("数学、ＬＨＲ", fstrSSName(s1, 1, 2, 0, 0))
+        Assert.Equal("選択1", fstrSSName(s1, 1, 3, 0, 0))
+        Dim f() As Integer = {0, 3, 5, 3, 0}
+        sDBLCheck(f)
+        Assert.Equal({2, 3, 5, 0, 0}, f)
+        Dim s2 = AddS(1, 1, 1, 1, 1)
+        Assert.Equal(1, funSComp(Sentaku(s1), Sentaku(s2), 1))
+        Assert.Equal(0, funSComp(Sentaku(s2), Sentaku(s1), 1))
+        sLessonSQSet()
+        Assert.Equal(2, Sessions(j3).CRLT(0).intSQ)
+        Assert.Equal(3, Sentaku(s1).CRLT(1).intSQ)
+    End Sub
+
+    <Fact>
+    Public Sub J26_CombosAndTextHelpers()
+        Build()
+        Teach(1).strZoku2 = "国語" : Teach(2).strZoku2 = "数学" : Teach(3).strZoku2 = "国語"
+        Teach(2).strZoku4 = "教務"
+        Dim f As New Form, cb As New ComboBox, tip As New Label With {.Name = "ToolTip1"}
+        f.Controls.Add(cb) : f.Controls.Add(tip)
+        sComb1Set(cb, "")
+        Assert.Equal({"", "国語", "数学"}, cb.Items.Cast(Of String).ToArray)
+        Assert.Equal("登録されている科コメントにチェックをつけます", tip.Text)
+        sComb1LSNSet(cb, "")
+        Assert.Equal(2, cb.Items.Count)
+        sComb3Set(cb, "")
+        Assert.Equal({"", "", "教務"}, cb.Items.Cast(Of String).ToArray)
+        SCombSetTCR(cb, 1, 2)
+        Assert.Equal("１年３", cb.SelectedItem)
+        Array.Clear(gstrDay, 0, gstrDay.Length)
+        gstrDay(1) = "月" : gstrDay(2) = "火"
+        SCombSetDays(cb, "火")
+        Assert.Equal(1, cb.SelectedIndex)
+        sComb2Set(cb, "中２年")
+        Assert.Equal(8, cb.SelectedIndex)
+        Dim col As New DataGridViewComboBoxColumn
+        sComb2Set(col, "")
+        Assert.Equal(20, col.Items.Count)
+        Assert.Equal("ＡＢ　　", fSTRNW("AB", 4))
+        Assert.Equal("abc", fsMTrim(" a　b c "))
+        Dim t As New REMOVEcrlfTextBox With {.Text = "abc"}
+        f.Controls.Add(t)
+        Text_Sel(t)
+        Assert.Equal(3, t.SelectionLength)
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub J27_DaysAndHoursAboveNormal()
+        Build()
+        gintDay = 20 : gintHour = 18
+        InitDayAndHour()
+        Assert.Equal(20, gintobiNum.GetUpperBound(0))
+        Assert.Equal(21, gintobiNum.GetUpperBound(1))
+        Assert.Equal(20, gstrDay.GetUpperBound(0))
+        Assert.Equal(18, gstrHour.GetUpperBound(0))
+        Assert.Equal(20, TenaARI.iNM.GetUpperBound(0))
+        Assert.Equal(18, gintMASK.iNM.GetUpperBound(1))
+    End Sub
+
+End Class
