@@ -151,7 +151,6 @@ Partial Module MainAndSub
 
     Public Sub Main()
 
-        Dim ffname As String
         Dim i As Integer
         Dim ithread As Threading.Thread
 

@@ -13,6 +13,7 @@ Public Class FilesTests
         subInitTBL()
         gintAIRENDO = 1
         MdiParentForm.Instance.Show()
+        MdiParentForm.Instance.Text = Title
         gstrDESTPATH = "" : gstrDataFileName = ""
         Try
             DeleteSetting("jalroMexT", "Recent")
@@ -29,10 +30,21 @@ Public Class FilesTests
         Assert.Equal(2, gintModeFLG)
         Assert.Equal(Sample, GetSetting("jalroMexT", "Recent", "1"))
         Fresh()
-        MdiParentForm.Instance.Text = Title
         Assert.Equal(0, fintOpenFile(Path.Combine(Tmp, "nai.idex")))
         Assert.Equal("", gstrDESTPATH)
         Assert.Equal(Title, MdiParentForm.Instance.Text)
+        ' the start-up form opens the file it is given (text mode: the temporary file's name) the same way
+        SaveSetting("jalroMexT", "OPTION", "TEMPPATH", Sample)
+        GBolTextFile = True
+        Dim kidou = frmKidouSP.Instance
+        Try
+            kidou.Show(MdiParentForm.Instance)
+            kidou.cmdOpen.PerformClick()
+        Finally
+            GBolTextFile = False
+        End Try
+        Assert.True(kidou.IsDisposed)
+        Assert.Equal(Title & "sample.idex", MdiParentForm.Instance.Text)
     End Sub
 
     <Fact>
@@ -106,6 +118,11 @@ Public Class FilesTests
         ' removing slot 1 by number moves the rest up and rebuilds the menu
         RegSort(1)
         Assert.Equal({"B.idex", "終了(&X)"}, {11, 12}.Select(Function(i) items(i).Text))
+        ' clicking an entry opens that file
+        subPutRecentFiles(Sample)
+        RegSort(0)
+        items(11).PerformClick()
+        Assert.Equal(Title & "sample.idex", MdiParentForm.Instance.Text)
     End Sub
 
     <Fact>
