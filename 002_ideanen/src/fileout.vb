@@ -245,7 +245,7 @@ subGetPathNameError:
 
                     ' A blank or all-space mask is replaced by the default mask built from the
                     ' current day and period counts.
-                    If strCLTR = "" Or strCLTR = "                                                                                                 " Then 'Mod Start 14/08/31
+                    If strCLTR = "" Or strCLTR = Space(96) Then 'Mod Start 14/08/31
                         ClassCLTR(icl).strOPT = fstrAstrMake("")
                     Else
                         ClassCLTR(icl).strOPT = CType(strCLTR, Char())
@@ -277,7 +277,7 @@ subGetPathNameError:
                     Input(k, LessonCLTR(ibyou).intNum)
                     Input(k, LessonCLTR(ibyou).intEXR)
                     Input(k, LessonCLTR(ibyou).intCount)
-                    If strCLTR = "" Or strCLTR = "                                                                                                 " Then 'Mod Start 14/08/31
+                    If strCLTR = "" Or strCLTR = Space(96) Then 'Mod Start 14/08/31
                         LessonCLTR(ibyou).strOPT = fstrAstrMake("")
                     Else
                         LessonCLTR(ibyou).strOPT = CType(strCLTR, Char())
@@ -306,7 +306,7 @@ subGetPathNameError:
                     Input(k, TeachCLTR(ibyou).intNum)
                     Input(k, TeachCLTR(ibyou).intEXR)
                     Input(k, TeachCLTR(ibyou).intCount)
-                    If strCLTR = "" Or strCLTR = "                                                                                                 " Then 'Mod Start 14/08/31
+                    If strCLTR = "" Or strCLTR = Space(96) Then 'Mod Start 14/08/31
                         TeachCLTR(ibyou).strOPT = fstrAstrMake("")
                     Else
                         TeachCLTR(ibyou).strOPT = CType(strCLTR, Char())
@@ -545,9 +545,13 @@ subGetNewFileEnd:
                 PRCHelp.StartInfo = PINFHelp
                 PRCHelp.Start()
                 ' The viewer's process name is remembered in the registry so a later call can find
-                ' the open window.
-                GstrNameOfHelpP = PRCHelp.ProcessName
-                SaveSetting(appName:="ideanen", Section:="USER", Key:="NameOfHelp", Setting:=GstrNameOfHelpP)
+                ' the open window. ProcessName throws when no running process is tied to the start
+                ' (the guide went to a viewer already open, or it has ended): the guide is open all the same.
+                Try
+                    GstrNameOfHelpP = PRCHelp.ProcessName
+                    SaveSetting(appName:="ideanen", Section:="USER", Key:="NameOfHelp", Setting:=GstrNameOfHelpP)
+                Catch ex As InvalidOperationException
+                End Try
             End If
         Catch ex As Exception
             PRCHelp = Nothing

@@ -1,0 +1,2 @@
+Public Class frmMsg
+End Class
