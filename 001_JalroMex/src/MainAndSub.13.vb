@@ -149,7 +149,7 @@ Partial Module MainAndSub
         '元の側の時間番号と連続指定を振り直す
         Sessions(JJ).intNKJH(0).intJnum = 0
         For cc = 1 To Sessions(JJ).numMAX
-            Sessions(JJ).intNKJH(cc).intJnum = Sessions(JJ).intNKJH(cc - 1).intJnum + 1
+            Sessions(JJ).intNKJH(cc).intJnum = Sessions(JJ).intNKJH(cc).intKnum
             ' Codes collapse to a family base of 10 or 20. Anything outside 10 to 23 becomes 10.
             Select Case Sessions(JJ).intNKJH(cc).intHOPT
                 Case 10 To 13

@@ -148,7 +148,7 @@ Partial Module MainAndSub
                     ' and gets the colour of slot 32.
                     If j < 32 Then j = j + 1
 
-                    gstrColor(j) = Lesson(i).strZoku2
+                    gstrColor(j) = Trim(Lesson(i).strZoku2)
                     Lesson(i).lngColor = glngColorTBL(j)
 
                 End If
@@ -209,7 +209,7 @@ Partial Module MainAndSub
                 If Teach(i).lngColor = 0 Then
                     If j < 32 Then j = j + 1
 
-                    gstrColor(j) = Teach(i).strZoku2
+                    gstrColor(j) = Trim(Teach(i).strZoku2)
                     Teach(i).lngColor = glngColorTBL(j)
 
                 End If

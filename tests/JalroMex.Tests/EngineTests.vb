@@ -125,6 +125,9 @@ Public Class EngineTests
         a.Hide()
         FrmTHREAD(a)
         Assert.False(a.Picture1(3).Visible)
+        gcurPoint = 0
+        a.Command3_Click(a._Command3_1, EventArgs.Empty)
+        Assert.Equal(1, gcurPoint)
         a.Close()
     End Sub
 
@@ -407,6 +410,213 @@ Public Class EngineTests
         Assert.Equal(18, gstrHour.GetUpperBound(0))
         Assert.Equal(20, TenaARI.iNM.GetUpperBound(0))
         Assert.Equal(18, gintMASK.iNM.GetUpperBound(1))
+        gintDay = 5 : gintHour = 17
+        InitDayAndHour()
+        Assert.Equal(17, gintobiNum.GetUpperBound(0))
+        Assert.Equal(20, gstrDay.GetUpperBound(0))
+    End Sub
+
+    '--- rules the jobs rest on ---
+
+    <Fact>
+    Public Sub Placing_DemotesUnplacedFixed_AcceptsFlaggedTeacher_WritesBlocks_LiftsElectives()
+        Build()
+        Dim j1 = AddJ(1, 1, 1, 1, 3), j2 = AddJ(2, 2, 1, 0, 1)
+        Sessions(j1).intNKJH(1).intHOPT = 27
+        Sessions(j1).intNKJH(3).intJnum = 2
+        Place(Sessions(j1), 2, 1, 3) : Place(Sessions(j1), 3, 1, 4)
+        Place(Sessions(j2), 1, -1, 2)
+        gSPFlg = 5
+        Dim s1 = AddS(1, 1, 1, 1, 1)
+        Place(Sentaku(s1), 1, 2, 2, 25)
+        sJSSETALL(False)
+        Assert.Equal(17, Sessions(j1).intNKJH(1).intHOPT)
+        Assert.Equal(j1, AIgogo.NOKORI(1).intNum)
+        Assert.Equal(1, Cell(InClass2020, 1, 1, 4).IntNumZero)
+        Assert.Equal(0, Sessions(j2).intDnum(1))
+        Assert.Equal(j2, AIgogo.NOKORI(2).intNum)
+        Assert.Equal(35, Sentaku(s1).intNKJH(1).intHOPT)
+        Assert.Equal(0, Sentaku(s1).intDnum(1))
+        Assert.Equal(3, gintKOMA)
+        sJSSETALL(False)
+        Assert.Equal(4, gintKOMA)
+        Assert.Equal(3, AIgogo.NOKORI(0).intNum)
+    End Sub
+
+    <Fact>
+    Public Sub Log_TooManyPeriodsUnlessTwoPerDay_IncompleteElectiveOnce()
+        Build()
+        gintONAJI = 1
+        Dim j1 = AddJ(1, 1, 1, 1, 6)
+        AddS(1, 0, 1, 1, 1, 0, 2, 2, 2)
+        fmLOG.Instance.Text1.Text = ""
+        sJSoutALL()
+        Assert.Equal(2, AIgogo.errSJUGYO)
+        Assert.Equal("授業時数が多いため、配置できない授業があります。配置するためにはオプションを変更してください（1行目： クラス=１年１：教室=１年１：科目=数学：先生=佐藤）" & vbCrLf &
+                     "クラスが未設定(空白)の選択合同展開ＴＴ授業があります（選択1： 教室=１年１：科目=数学：先生=佐藤）" & vbCrLf, fmLOG.Instance.Text1.Text)
+        Lesson(1).int2PerDay = 1 : Sessions(j1).AvailableDays = {1}
+        fmLOG.Instance.Text1.Text = ""
+        sJSoutALL()
+        Assert.DoesNotContain("授業時数", fmLOG.Instance.Text1.Text)
+    End Sub
+
+    <Fact>
+    Public Sub Counting_KindsFollowOptions_EmptyTeachersGiveZeroTable()
+        Build()
+        Dim j1 = AddJ(1, 1, 1, 1, 2), j2 = AddJ(1, 1, 2, 1, 1), j3 = AddJ(2, 2, 1, 1, 1)
+        Sessions(j3).intSpecialP = 1
+        Place(Sessions(j1), 1, 1, 1) : Place(Sessions(j1), 2, 2, 1) : Place(Sessions(j2), 1, 3, 1) : Place(Sessions(j3), 1, 4, 1)
+        AddS(1, 3, 3, 1, 2).ToString()
+        Sentaku(1).intCRLTMAX = 0
+        sJSSETALL(False)
+        gintLCNT = 1 : gintLSPCNT = 0
+        CountTjikan()
+        Assert.Equal({3, 3, 0}, {Tjikan(1, 0), Tjikan(1, 1), Tjikan(1, 2)})
+        gintLCNT = 0 : gintLSPCNT = 1
+        CountTjikan()
+        Assert.Equal({3, 2, 1}, {Tjikan(1, 0), Tjikan(1, 1), Tjikan(1, 2)})
+        sCountKOMA()
+        Assert.Equal(5, gintKOMA)
+        Assert.Equal(0, gintNOKORI)
+        gintTeach = 0
+        CountTjikan()
+        Assert.Equal(0, Tjikan(1, 0))
+    End Sub
+
+    <Fact>
+    Public Sub Editing_ZeroFieldsNeverMatch_ErasedCategoryLeavesRemainingList()
+        Build()
+        Dim j1 = AddJ(1, 1, 1, 0, 1)
+        AddS(1, 2, 2, 2, 2)
+        JyugyoEditAt(New tblCRLT)
+        Assert.Equal(1, LastSessionIndex)
+        SentakuEditAt(New tblCRLT With {.intC = 3})
+        Assert.Equal(1, ChoiceCount)
+        Assert.Equal(1, Sentaku(1).intCRLTMAX)
+        gSPFlg = 5
+        sJSSETALL(False)
+        ERASE_BY_CRLT(True, False, False, False)
+        Assert.Equal(0, AIgogo.NOKORI(1).intC)
+        Assert.Equal(1, AIgogo.NOKORI(1).intR)
+        Assert.Equal(0, Sessions(j1).CRLT(0).intC)
+        Assert.Equal(2, Sentaku(1).CRLT(1).intR)
+    End Sub
+
+    <Fact>
+    Public Sub Renumbering_RecordsUndoOnlyWhenOnAndKeepsTheLimit()
+        Build()
+        AddJ(1, 1, 1, 1, 1)
+        ItteModosi.gintItteFLG = 0
+        ReNumTeach()
+        Assert.Equal(0, ItteT(0).Index)
+        ItteModosi.gintItteFLG = 1 : ItteTMAX = 2 : ItteCount = 7
+        ReNumTeach() : ReNumTeach()
+        Teach(1).strName = "x"
+        ReNumTeach()
+        Assert.Equal(2, ItteT(0).Index)
+        Assert.Equal(7, ItteT(2).ItteNo)
+        Assert.Equal("佐藤", CType(ItteT(1).Data, tblClass())(1).strName)
+        Assert.Equal(3, ItteJ(0).Index)
+        BackFLG = 1
+        ReNumTeach()
+        Assert.Equal(3, ItteJ(0).Index)
+    End Sub
+
+    <Fact>
+    Public Sub Splitting_WholeSessionStays_Split2RebuildsBlocksThatStillCount()
+        Build()
+        Dim j1 = AddJ(1, 1, 1, 1, 2)
+        Sessions(j1).intNKJH(2).intJnum = 1
+        Dim JJ = j1, Jn = 1
+        Assert.Equal(1, fJSplit(JJ, Jn))
+        Assert.Equal(1, LastSessionIndex)
+        Dim j2 = AddJ(1, 1, 1, 1, 5)
+        Place(Sessions(j2), 1, 1, 3) : Place(Sessions(j2), 2, 1, 4) : Place(Sessions(j2), 3, 1, 5) : Place(Sessions(j2), 4, 2, 1) : Place(Sessions(j2), 5, 3, 1)
+        JJ = j2 : Dim KN = 5
+        fJSplit2(JJ, KN)
+        Assert.Equal({11, 12, 13, 10}, Array.ConvertAll(Sessions(j2).intNKJH, Function(x) x.intHOPT).Skip(1).Take(4).ToArray)
+        sCountKOMA()
+        Assert.Equal(4, gintKOMA)
+    End Sub
+
+    <Fact>
+    Public Sub Lookups_LowestEntryWins_ContainedNamesSkipped_OldestDrops()
+        Build()
+        Dim j1 = AddJ(1, 1, 1, 1, 1), j2 = AddJ(1, 2, 2, 2, 1)
+        Place(Sessions(j1), 1, 1, 1) : Place(Sessions(j2), 1, 1, 1)
+        sJSSETALL(False)
+        Dim CC = 0, RR = 0, LL = 0, TT = 0, JJ = 0, SS = 0
+        Assert.Equal(1, subiCTNSet(Cell(InClass2020, 1, 1, 1), Nothing, 3, CC, RR, LL, TT, JJ, SS))
+        Assert.Equal(j1, JJ)
+        Assert.Equal(0, intLLgetin(3, 10, 1, 1, 1, 0))
+        Lesson(1).strName = "数学A"
+        AddRec(Lesson, gintLesson, "数学")
+        Dim s = AddS(1, 1, 1, 1, 1, 2, 2, 3, 1)
+        gintSSName = 1
+        Assert.Equal("数学A", fstrSSName(s, 1, 1, 0, 0))
+        gintSSName = 0
+        Assert.Equal("選択1", fstrSSName(s, 1, 1, 0, 0))
+        Dim iCTN() As Integer = {0, 1, 2, 3, 4, 5, 6, 7, 8}
+        subiCTNINC(0, iCTN)
+        Assert.Equal(1, iCTN(1))
+        subiCTNINC(9, iCTN)
+        Assert.Equal({9, 9, 1, 2, 3, 4, 5, 6, 7}, iCTN)
+        Dim s2 = AddS(1, 2, 2, 2, 1)
+        Assert.Equal(1, funSComp(Sentaku(s2), Sentaku(s), 1))
+        Dim before = AIgogo.NOKORI
+        SsortNokori(0)
+        Assert.Same(before, AIgogo.NOKORI)
+    End Sub
+
+    <Fact>
+    Public Sub Colours_RunsKeepColourAcrossYearColoured_GroupsMatchTrimmed()
+        Build()
+        Class_Renamed(1).strZoku1 = "大１年" : Class_Renamed(3).strZoku1 = ""
+        subColCset()
+        Assert.Equal(glngColorTBL(1), Class_Renamed(1).lngColor)
+        Assert.Equal(glngNENColor(1), Class_Renamed(2).lngColor)
+        Assert.Equal(glngColorTBL(1), Class_Renamed(3).lngColor)
+        Lesson(1).strZoku2 = "理科 " : Lesson(2).strZoku2 = "理科 "
+        subColLset()
+        Assert.Equal(Lesson(1).lngColor, Lesson(2).lngColor)
+        Teach(1).strZoku2 = "理科 " : Teach(2).strZoku2 = "理科 "
+        subColTset()
+        Assert.Equal(Teach(1).lngColor, Teach(2).lngColor)
+    End Sub
+
+    <Fact>
+    Public Sub Names_PatternFlagsAndGradesBeyondTheLimit()
+        Build()
+        GintNEN_MAX = 1
+        subMakeClassRoom(2, 1, "", 3, 7, False, False)
+        GintNEN_MAX = 6
+        Assert.Equal("１一１一Ａ", Class_Renamed(4).strName)
+        Assert.Equal("ほか", Class_Renamed(5).strZoku1)
+        Assert.Equal(3, gintRoom)
+        subMakeClassRoomTK(0, 1, "", 3, 1, False, False)
+        Assert.Equal("１１", Class_Renamed(6).strName)
+        Assert.Equal("一１", Class_Renamed(9).strName)
+    End Sub
+
+    <Fact>
+    Public Sub Combos_FallBackAndLeaveTheTipWhenEmpty_TextCutsShort()
+        Build()
+        Dim f As New Form, cb As New ComboBox, tip As New Label With {.Name = "ToolTip1"}
+        f.Controls.Add(cb) : f.Controls.Add(tip)
+        sComb1Set(cb, "")
+        Assert.Equal("科コメントの登録がありませんでした", tip.Text)
+        SCombSetTCR(cb, 0, 5)
+        Assert.Equal(-1, cb.SelectedIndex)
+        sComb2Set(cb, "大学")
+        Assert.Equal(1, cb.SelectedIndex)
+        sComb2Set(cb, Nothing)
+        Assert.Equal(0, cb.SelectedIndex)
+        Assert.Equal(23, fSTRNW("AB", 30).Length)
+        gintTeach = 0 : tip.Text = "t"
+        sComb1Set(cb, "")
+        Assert.Equal(1, cb.Items.Count)
+        Assert.Equal("t", tip.Text)
+        f.Dispose()
     End Sub
 
 End Class
