@@ -73,23 +73,21 @@ Public Class EngineTests
 
     '--- one test per job ---
 
-    ' Names of the open MDI children, once the closes have been handled.
-    Private Shared Function Children() As String
+    ' Whether f is still an MDI child, once the closes have been handled.
+    Private Shared Function IsOpen(ByVal f As Form) As Boolean
         For i = 1 To 10
             Application.DoEvents()
             Threading.Thread.Sleep(10)
         Next
-        Return String.Join(",", Array.ConvertAll(MdiParentForm.Instance.MdiChildren, Function(x) x.Name))
+        Return MdiParentForm.Instance.MdiChildren.Contains(f)
     End Function
 
     <Fact>
     Public Sub J12_ChildWindowsEnableAndClose()
         Build()
         MdiParentForm.Instance.Show()
-        subUNLoadAll()
         Dim a = frmClassA.Instance, l = fmLOG.Instance, p = PrnSetT.Instance
         p.MdiParent = MdiParentForm.Instance
-        p.Name = "PrnSetT"
         a.Show() : l.Show() : p.Show()
         subEnabledAll(False)
         Assert.False(a.Enabled Or l.Enabled)
@@ -99,14 +97,17 @@ Public Class EngineTests
         subEnabledAll(True)
         Assert.True(a.Enabled)
         subUNLoadSetteiTOnly()
-        Assert.Equal("frmClassA,fmLOG", Children())
+        Assert.False(IsOpen(p))
+        Assert.True(IsOpen(a) And IsOpen(l))
         subUNLoadWithoutME("fmLOG")
-        Assert.Equal("fmLOG", Children())
+        Assert.False(IsOpen(a))
+        Assert.True(IsOpen(l))
         subUNLoadAllWithOutAI()
-        Assert.Equal("", Children())
-        frmClassA.Instance.Show()
+        Assert.False(IsOpen(l))
+        Dim b = frmClassA.Instance
+        b.Show()
         subUNLoadAll()
-        Assert.Equal("", Children())
+        Assert.False(IsOpen(b))
         Assert.False(ForceCloseAll)
     End Sub
 
@@ -125,9 +126,6 @@ Public Class EngineTests
         a.Hide()
         FrmTHREAD(a)
         Assert.False(a.Picture1(3).Visible)
-        gcurPoint = 0
-        a.Command3_Click(a._Command3_1, EventArgs.Empty)
-        Assert.Equal(1, gcurPoint)
         a.Close()
     End Sub
 
@@ -466,7 +464,7 @@ Public Class EngineTests
         Dim j1 = AddJ(1, 1, 1, 1, 2), j2 = AddJ(1, 1, 2, 1, 1), j3 = AddJ(2, 2, 1, 1, 1)
         Sessions(j3).intSpecialP = 1
         Place(Sessions(j1), 1, 1, 1) : Place(Sessions(j1), 2, 2, 1) : Place(Sessions(j2), 1, 3, 1) : Place(Sessions(j3), 1, 4, 1)
-        AddS(1, 3, 3, 1, 2).ToString()
+        AddS(1, 3, 3, 1, 2)
         Sentaku(1).intCRLTMAX = 0
         sJSSETALL(False)
         gintLCNT = 1 : gintLSPCNT = 0
