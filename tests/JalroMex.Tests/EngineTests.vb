@@ -127,6 +127,20 @@ Public Class EngineTests
         FrmTHREAD(a)
         Assert.False(a.Picture1(3).Visible)
         a.Close()
+        Dim j1 = AddJ(1, 1, 1, 1, 1)
+        Place(Sessions(j1), 1, 1, 1)
+        sJSSETALL(False)
+        Dim t = frmTeachJA.Instance
+        t.Show()
+        Sessions(j1).CRLT(0).intL = 2
+        sJSSETALL(False)
+        UpdateTJAJS()
+        Assert.Equal("ＬＨＲ", t.grdTena.Rows(0).Cells(0).Value)
+        Sessions(j1).CRLT(0).intL = 1
+        sJSSETALL(False)
+        sfrmPaintCRLT(Sessions(j1))
+        Assert.Equal("数学", t.grdTena.Rows(0).Cells(0).Value)
+        t.Close()
     End Sub
 
     <Fact>
