@@ -1,11 +1,11 @@
-' K3 for .ide/.idex: data/sample.idex was written by the timetable program's save routine
-' (JalroMex funPutIdeFile, the same file as tests/JalroMex.Tests/data/sample.idex): days 月・火 of 2
+' K3 for .ide/.idex: tests/JalroMex.Tests/data/sample.idex was written by the timetable program's
+' save routine (JalroMex funPutIdeFile): days 月・火 of 2
 ' hours, 2 classes, 2 lessons, 2 teachers (the second not on 火１), session 1 with one period at
 ' 月１ and one not placed, session 2 at 火２, elective 選択A at 月２ for both classes.
 Public Class FunGetIdeFileJTests
     <Fact>
     Public Sub IdexWrittenByTheTimetableProgramIsRead()
-        gstrDESTPATH = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "data", "sample.idex"))
+        gstrDESTPATH = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "JalroMex.Tests", "data", "sample.idex"))
         subGetNewFile()
         Assert.Equal(1, IDEFLG)
         Assert.Equal({2S, 2S, 2S, 2S, 2S, 1S}, {gintDMAX, gintHMAX, gintCMAX, gintLMAX, gintTMAX, gintSMAX})
