@@ -206,9 +206,9 @@ Module Define
     '--- 共通の変数 ---
     Public BackFLG, ChoiceCount, cutCFLG, cutJFLG, cutLFLG, cutRFLG, cutSAFLG, cutSFLG As Integer
     Public cutTFLG, F_Int_LimitAlwaysViewUI, F_Int_LimitDHType, gcurPoint, gflgDO, gintABC, GintAfter_CLAB, GintAfter_TEAB As Integer
-    Public gintAIRENDO, gintAtoBMAX, gintCHUDAN, gintClass, gintClassMASK, gintCores, gintDAME, gintDay As Integer
+    Public gintAIRENDO, gintAtoBMAX, gintCHUDAN, gintClass, gintClassMASK, gintCores, gintDAME As Integer
     Public GintFileState, gintFontRatio, gintFontRatiov2, gintFRAME, gintGuideFLG, gintGuideMSG, gintGuideMSGB, gintGuideNum As Integer
-    Public gintHiruyasumi, gintHour, gintIdoSel, gintJOHOV, gintKOMA, gintLCNT, gintLesson, gintLessonMASK As Integer
+    Public gintHiruyasumi, gintIdoSel, gintJOHOV, gintKOMA, gintLCNT, gintLesson, gintLessonMASK As Integer
     Public gintLSPCNT, gintModeFLG, GintMoveWithXButtonWheel, gintNIDOBI, gintNOKORI, gintNOKORISJ, GintNoOverHiruyasumi, gintNoTndm As Integer
     Public gintObiDay, gintObiHour, gintObiMax, gintObiStart, gintOBIFLG, gintONAJI, gintONAJIJS, gintONAJIJSEN As Integer
     Public gintOPT1JKI, gintOPT1JKN, gintOPTAfterCLMAX, gintOPTAfterTEMAX, gintOPTCHO, gintOPTDbl, gintOPTDBLV, gintOPTGOZEN As Integer
@@ -233,8 +233,9 @@ Module Define
     Public gstrDataFileName, gstrDataPathName, gstrDESTPATH, gstrGetFile, gstrGetPath, GSTRLHRname, GstrNameOfHelpP, gstrOptionSettei As String
     Public gstrOptReg, gstrSavePath, gstrUsrID, gstrAplPath, printEnd, printErr, printErr2, SchoolFlag As String
     Public TempFileN As String
+    Public gintDay As Integer = 5, gintHour As Integer = 6 '起動時の週（５日・６時限）。ファイルを開くとその値になる
     Public GintNEN_MAX As Integer = 6 '学年名（YearNames）を使う学年の上限
-    Public GBolTextFile As Boolean
+    Public GBolTextFile As Boolean = True
     Public F_Bol_LimitAll As Boolean
     Public F_CRLT_LimitDHCRLT As tblCRLT
     Public GSngSysFntHRatio As Single

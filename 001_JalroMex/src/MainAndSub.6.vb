@@ -14,11 +14,11 @@ Partial Module MainAndSub
         '作業用
         fstrGetPathName = "" '警告対応 2016 10 22
 
-        ' In text mode no dialog is shown. intSEL and strFilename are ignored, and the path
+        ' Outside text mode no dialog is shown. intSEL and strFilename are ignored, and the path
         ' of a temporary file is returned instead. The same file is reused across calls and runs
         ' as long as it still exists, because its path is kept with SaveSetting under
         ' jalroMexT/OPTION/TEMPPATH.
-        If GBolTextFile = True Then
+        If GBolTextFile = False Then
             TempFileN = GetSetting("jalroMexT", "OPTION", "TEMPPATH", "")
             ' An empty setting or a stored file that has since been deleted both lead to a new
             ' temporary file. Otherwise the stored path is returned unchanged.

@@ -21,7 +21,7 @@ Public Class MdiParentForm
 
     '名前を付けて保存
     Public Sub menuSaveAs_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles menuSaveAs.Click
-        Dim strFile As String = fstrGetPathName(-2, gstrDESTPATH)
+        Dim strFile As String = fstrGetPathName(-2, gstrDataPathName & gstrDataFileName)
         If strFile = "" Then Exit Sub
         If funPutIdeFile(strFile) <> 0 Then Exit Sub
         gstrDESTPATH = strFile
@@ -31,8 +31,31 @@ Public Class MdiParentForm
         gintUpdateFlg = 0
     End Sub
 
+    '開く（起動時のフォームからも）。それまでのファイルのウィンドウを閉じてから開く
+    Public Sub menuOpen_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles menuOpen.Click
+        Dim strFile As String = fstrGetPathName(3, "")
+        If strFile = "" Then Exit Sub
+        Call subUNLoadAll()
+        Call fintOpenFile(strFile)
+    End Sub
+
+    '上書き保存。タイトルのファイル（読み込んだ .idd は別名）でなければ名前を付けて保存
+    Private Sub menuSave_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles menuSave.Click
+        If gstrDataPathName & gstrDataFileName <> gstrDESTPATH Then
+            Call menuSaveAs_Click(eventSender, eventArgs)
+        ElseIf funPutIdeFile(gstrDESTPATH) = 0 Then
+            gintUpdateFlg = 0
+        End If
+    End Sub
+
+    '終了
+    Private Sub menuEnd_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles menuEnd.Click
+        Close()
+    End Sub
+
     '最近使ったファイルを開く
     Public Sub MRecent_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs)
+        Call subUNLoadAll()
         Call fintOpenFile(eventSender.Text)
     End Sub
 

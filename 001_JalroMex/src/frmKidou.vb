@@ -28,10 +28,7 @@ Public Class frmKidou
     End Sub
 
     Private Sub cmdOpen_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles cmdOpen.Click
-        Dim strFile As String = fstrGetPathName(3, "")
-        If strFile = "" Then Exit Sub
-        Close()
-        Call fintOpenFile(strFile)
+        Call MdiParentForm.Instance.menuOpen_Click(eventSender, eventArgs)
     End Sub
 End Class
 

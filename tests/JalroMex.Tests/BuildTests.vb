@@ -27,6 +27,27 @@ Public Class BuildTests
         Assert.Single(MsgBoxes.Answer(Sub() Assert.False(OptOutLicense())))
     End Sub
 
+    ' A fresh copy of the program's globals, as at start, keeps the saved lunch slot and mask cells.
+    <Fact>
+    Public Sub SavedLunchSlotAndMaskHoldAtTheStartWeek()
+        ClearSettings()
+        gintDay = 5 : gintHour = 6
+        Dim t As New Define.tbl1416(True)
+        t.iNM(1, 2) = 5 : t.iNM(3, 4) = 12
+        Dim start = AppDomain.CreateDomain("start", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        start.SetData("mask", fstriNMComp(t))
+        start.DoCallBack(AddressOf StartWithSavedOptions)
+        Assert.Equal({3, 5, 12}, CType(start.GetData("read"), Integer()))
+        AppDomain.Unload(start)
+    End Sub
+
+    Private Shared Sub StartWithSavedOptions()
+        SaveSetting("jalroMexT", "USER", "HIRUYASUMI", "3")
+        SaveSetting("jalroMexT", "OPTION", "OPTMASK", AppDomain.CurrentDomain.GetData("mask"))
+        fiRegCheck()
+        AppDomain.CurrentDomain.SetData("read", New Integer() {gintHiruyasumi, gintMASK.iNM(1, 2), gintMASK.iNM(3, 4)})
+    End Sub
+
     <Fact>
     Public Sub PresetSectionAndLunchSlotRules()
         ClearSettings()

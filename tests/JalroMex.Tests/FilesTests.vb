@@ -33,15 +33,15 @@ Public Class FilesTests
         Assert.Equal(0, fintOpenFile(Path.Combine(Tmp, "nai.idex")))
         Assert.Equal("", gstrDESTPATH)
         Assert.Equal(Title, MdiParentForm.Instance.Text)
-        ' the start-up form opens the file it is given (text mode: the temporary file's name) the same way
+        ' the start-up form opens the file it is given (no dialog: the temporary file's name) the same way
         SaveSetting("jalroMexT", "OPTION", "TEMPPATH", Sample)
-        GBolTextFile = True
+        GBolTextFile = False
         Dim kidou = frmKidouSP.Instance
         Try
             kidou.Show(MdiParentForm.Instance)
             kidou.cmdOpen.PerformClick()
         Finally
-            GBolTextFile = False
+            GBolTextFile = True
         End Try
         Assert.True(kidou.IsDisposed)
         Assert.Equal(Title & "sample.idex", MdiParentForm.Instance.Text)
@@ -80,7 +80,7 @@ Public Class FilesTests
         Dim outFile = Path.Combine(Tmp, "out.idex")
         File.WriteAllText(outFile, "")
         SaveSetting("jalroMexT", "OPTION", "TEMPPATH", outFile)
-        GBolTextFile = True
+        GBolTextFile = False
         Try
             Assert.Equal(0, fintOpenFile(Sample))
             gintUpdateFlg = 1
@@ -98,7 +98,7 @@ Public Class FilesTests
             Assert.Equal(outFile, gstrDESTPATH)
             Assert.Equal(File.ReadAllText(Sample), File.ReadAllText(outFile))
         Finally
-            GBolTextFile = False
+            GBolTextFile = True
         End Try
     End Sub
 
@@ -126,15 +126,56 @@ Public Class FilesTests
     End Sub
 
     <Fact>
+    Public Sub ASecondFileFromTheRecentListShowsOnlyItsOwnWindows()
+        Fresh()
+        ' the same timetable in the simple-setup state, with grade 3 in place of grade 1
+        Dim kantan = Path.Combine(Tmp, "kantan.idex")
+        File.WriteAllText(kantan, File.ReadAllText(Sample).Replace("""IDEX"",1,", """IDEX"",0,").Replace("1年1組", "3年1組").Replace("""１年""", """３年"""))
+        Assert.Equal(0, fintOpenFile(kantan))
+        Dim items = MdiParentForm.Instance.menuFile.DropDownItems
+        Dim kids = Function() MdiParentForm.Instance.MdiChildren.Select(Function(f) f.Name).OrderBy(Function(n) n)
+        subPutRecentFiles(Sample) : RegSort(0)
+        items(11).PerformClick()
+        Assert.Equal({"frmAutoReport", "frmTenall2"}, kids())
+        subPutRecentFiles(kantan) : RegSort(0)
+        items(11).PerformClick()
+        Assert.Equal({"frmTestV"}, kids())
+        Assert.Equal("３年　3年1組" & vbCrLf & "２年　2年1組" & vbCrLf, frmTestV.Instance.lblNen.Text)
+    End Sub
+
+    <Fact>
+    Public Sub FileMenuOpensSavesAndEnds()
+        Fresh()
+        Dim f = MdiParentForm.Instance
+        Dim mine = Path.Combine(Tmp, "mine.idex")
+        File.Copy(Sample, mine, True)
+        SaveSetting("jalroMexT", "OPTION", "TEMPPATH", mine)
+        GBolTextFile = False
+        Try
+            f.menuOpen.PerformClick()
+            Assert.Equal(Title & "mine.idex", f.Text)
+            Class_Renamed(1).strName = "特進1組"
+            gintUpdateFlg = 1
+            f.menuSave.PerformClick()
+            Assert.Contains("特進1組", File.ReadAllText(mine))
+            Assert.Equal(0, gintUpdateFlg)
+        Finally
+            GBolTextFile = True
+        End Try
+        f.menuEnd.PerformClick()
+        Assert.True(f.IsDisposed)
+    End Sub
+
+    <Fact>
     Public Sub PathCodesWithoutDialogAndSplitting()
         Dim tmpFile = Path.Combine(Tmp, "t.idex")
         File.WriteAllText(tmpFile, "")
         SaveSetting("jalroMexT", "OPTION", "TEMPPATH", tmpFile)
-        GBolTextFile = True
+        GBolTextFile = False
         Try
             Assert.Equal(tmpFile, fstrGetPathName(-2, "x.ide"))
         Finally
-            GBolTextFile = False
+            GBolTextFile = True
         End Try
         MdiParentForm.Instance.CmnDialogOpen.FileName = "/d/e/f.ide"
         Assert.Equal("", fstrGetPathName(5, "q.ide"))

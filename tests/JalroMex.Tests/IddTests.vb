@@ -9,6 +9,17 @@ Public Class IddTests
     Private ReadOnly OldIdd As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "data", "old.idd"))
 
     <Fact>
+    Public Sub SaveAsAfterAnImportProposesTheShownIdeName()
+        Dim abc = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "IddTests")).FullName, "abc.idd")
+        File.Copy(OldIdd, abc, True)
+        subInitTBL()
+        MsgBoxes.Answer(Sub() fintOpenFile(abc))
+        Dim shown = MsgBoxes.Answer(Sub() MdiParentForm.Instance.menuSaveAs.PerformClick(), DialogResult.Cancel, "DialogForm")
+        Assert.Equal({"出力先のファイル名を指定"}, shown)
+        Assert.Equal(Path.ChangeExtension(abc, ".ide"), MdiParentForm.Instance.CmnDialogSave.FileName)
+    End Sub
+
+    <Fact>
     Public Sub OldFileOpensThroughMainsPath()
         gintDay = 5 : gintHour = 6
         subInitTBL()

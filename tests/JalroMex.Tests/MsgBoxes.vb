@@ -1,15 +1,17 @@
-' Test helper: runs code that may show message boxes, answers each one and keeps its text.
+' Test helper: runs code that may show message boxes (or other dialogs, by form type), answers each
+' one and keeps its text (a dialog's: its title).
 ' The tests share the program's globals, so they run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Friend Module MsgBoxes
-    Public Function Answer(ByVal action As Action, Optional ByVal reply As DialogResult = DialogResult.OK) As List(Of String)
+    Public Function Answer(ByVal action As Action, Optional ByVal reply As DialogResult = DialogResult.OK, Optional ByVal formType As String = "MessageBoxForm") As List(Of String)
         Dim shown As New List(Of String)
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms
-                                   If f.GetType.Name = "MessageBoxForm" AndAlso f.DialogResult = DialogResult.None Then
-                                       shown.Add(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+                                   If f.GetType.Name = formType AndAlso f.DialogResult = DialogResult.None Then
+                                       Dim text = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                       shown.Add(If(text Is Nothing, f.Text, text.GetValue(f)))
                                        f.DialogResult = reply
                                        Exit For
                                    End If
