@@ -69,9 +69,9 @@ Module fileout
                 ' from this file.
                 fmdiSt.cdlgMdiSave.FileName = fmdiSt.cdlgMdiOpen.FileName
                 strPATH = fmdiSt.cdlgMdiOpen.FileName
-                ' Characters are stripped back to the last backslash, leaving the folder with its
-                ' trailing "\". A path that has no backslash is cut to 2 characters.
-                Do Until Len(strPATH) <= 2 Or Right(strPATH, 1) = "\"
+                ' Characters are stripped back to the last "\" or "/", leaving the folder with its
+                ' trailing separator. A path that has neither is cut to 2 characters.
+                Do Until Len(strPATH) <= 2 Or Right(strPATH, 1) = "\" Or Right(strPATH, 1) = "/"
                     strPATH = Left(strPATH, Len(strPATH) - 1)
                 Loop
 

@@ -11,6 +11,6 @@ Public Class fmdiSt
         frmMsg.Show(Me)
         Call subGetNewFile()
         frmMsg.Hide()
-        If gstrDESTPATH <> "" Then Me.Text = "ideanen - " & IO.Path.GetFileName(gstrDESTPATH)
+        If gstrDESTPATH <> "" Then Me.Text = "ideanen - " & IO.Path.GetFileName(gstrDESTPATH) Else Me.Text = "ideanen"
     End Sub
 End Class

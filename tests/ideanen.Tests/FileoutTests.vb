@@ -18,6 +18,19 @@ Public Class FileoutTests
         f.Close()
     End Sub
 
+    <Fact>
+    Public Sub ABrokenFileAfterAGoodOneLeavesThePlainTitle()
+        Dim f As fmdiSt = Global.ideanen.My.MyProject.Forms.fmdiSt
+        f.Show()
+        Try
+            AnswerFileDialog(Path.Combine(Data, "small.idd"), Sub() f.mnuOpen.PerformClick())
+            MsgBoxes.Answer(Sub() AnswerFileDialog(Path.Combine(Data, "bad.idd"), Sub() f.mnuOpen.PerformClick()))
+            Assert.Equal("ideanen", f.Text)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
     ' The file dialog (Mono's own) is answered from a timer, as a user would: a file name typed
     ' in and Save/Open pressed, or Cancel pressed when the answer is empty.
     Private Sub AnswerFileDialog(ByVal answer As String, ByVal action As Action)
@@ -48,6 +61,15 @@ Public Class FileoutTests
         Assert.Equal(target, chosen)
         AnswerFileDialog("", Sub() chosen = fstrGetPathName(gconstFilePrint))
         Assert.Equal("", chosen)
+    End Sub
+
+    <Fact>
+    Public Sub V3FolderIsCutBackToTheLastSlash()
+        Dim v3 As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "v3")).FullName
+        File.WriteAllText(Path.Combine(v3, "CLASS001"), "")
+        Dim chosen As String = Nothing
+        AnswerFileDialog(Path.Combine(v3, "CLASS001"), Sub() chosen = fstrGetPathName(gconstFileoutTypeV3))
+        Assert.Equal(v3 & "/", chosen)
     End Sub
 
     <Fact>
