@@ -21,6 +21,17 @@ Public Class FilesTests
         End Try
     End Sub
 
+    ' Runs action with no dialogs: every file name asked for is answered with the temporary file.
+    Private Sub AnsweredWith(ByVal tempFile As String, ByVal action As Action)
+        SaveSetting("jalroMexT", "OPTION", "TEMPPATH", tempFile)
+        GBolTextFile = False
+        Try
+            action()
+        Finally
+            GBolTextFile = True
+        End Try
+    End Sub
+
     <Fact>
     Public Sub CommandLineOpensAnIdexAndIgnoresAMissingFile()
         Fresh()
@@ -34,15 +45,11 @@ Public Class FilesTests
         Assert.Equal("", gstrDESTPATH)
         Assert.Equal(Title, MdiParentForm.Instance.Text)
         ' the start-up form opens the file it is given (no dialog: the temporary file's name) the same way
-        SaveSetting("jalroMexT", "OPTION", "TEMPPATH", Sample)
-        GBolTextFile = False
         Dim kidou = frmKidouSP.Instance
-        Try
-            kidou.Show(MdiParentForm.Instance)
-            kidou.cmdOpen.PerformClick()
-        Finally
-            GBolTextFile = True
-        End Try
+        AnsweredWith(Sample, Sub()
+                                 kidou.Show(MdiParentForm.Instance)
+                                 kidou.cmdOpen.PerformClick()
+                             End Sub)
         Assert.True(kidou.IsDisposed)
         Assert.Equal(Title & "sample.idex", MdiParentForm.Instance.Text)
     End Sub
@@ -79,9 +86,7 @@ Public Class FilesTests
         Fresh()
         Dim outFile = Path.Combine(Tmp, "out.idex")
         File.WriteAllText(outFile, "")
-        SaveSetting("jalroMexT", "OPTION", "TEMPPATH", outFile)
-        GBolTextFile = False
-        Try
+        AnsweredWith(outFile, Sub()
             Assert.Equal(0, fintOpenFile(Sample))
             gintUpdateFlg = 1
             MdiParentForm.Instance.menuSaveAs_Click(MdiParentForm.Instance.menuSaveAs, EventArgs.Empty)
@@ -97,9 +102,7 @@ Public Class FilesTests
             Assert.Equal({"自動バックアップファイルを開きました。名前を変えて保存して下さい"}, shown)
             Assert.Equal(outFile, gstrDESTPATH)
             Assert.Equal(File.ReadAllText(Sample), File.ReadAllText(outFile))
-        Finally
-            GBolTextFile = True
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
@@ -149,9 +152,7 @@ Public Class FilesTests
         Dim f = MdiParentForm.Instance
         Dim mine = Path.Combine(Tmp, "mine.idex")
         File.Copy(Sample, mine, True)
-        SaveSetting("jalroMexT", "OPTION", "TEMPPATH", mine)
-        GBolTextFile = False
-        Try
+        AnsweredWith(mine, Sub()
             f.menuOpen.PerformClick()
             Assert.Equal(Title & "mine.idex", f.Text)
             Class_Renamed(1).strName = "特進1組"
@@ -159,9 +160,7 @@ Public Class FilesTests
             f.menuSave.PerformClick()
             Assert.Contains("特進1組", File.ReadAllText(mine))
             Assert.Equal(0, gintUpdateFlg)
-        Finally
-            GBolTextFile = True
-        End Try
+        End Sub)
         f.menuEnd.PerformClick()
         Assert.True(f.IsDisposed)
     End Sub
@@ -170,13 +169,7 @@ Public Class FilesTests
     Public Sub PathCodesWithoutDialogAndSplitting()
         Dim tmpFile = Path.Combine(Tmp, "t.idex")
         File.WriteAllText(tmpFile, "")
-        SaveSetting("jalroMexT", "OPTION", "TEMPPATH", tmpFile)
-        GBolTextFile = False
-        Try
-            Assert.Equal(tmpFile, fstrGetPathName(-2, "x.ide"))
-        Finally
-            GBolTextFile = True
-        End Try
+        AnsweredWith(tmpFile, Sub() Assert.Equal(tmpFile, fstrGetPathName(-2, "x.ide")))
         MdiParentForm.Instance.CmnDialogOpen.FileName = "/d/e/f.ide"
         Assert.Equal("", fstrGetPathName(5, "q.ide"))
         Assert.Equal({"/d/e/", "f.ide"}, {gstrGetPath, gstrGetFile})
