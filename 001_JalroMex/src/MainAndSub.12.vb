@@ -104,8 +104,8 @@ Partial Module MainAndSub
         comb1.Items.Insert(0, "")
         fin = 0
         ' With no teachers the list holds only the blank entry, and the tooltip and selection are
-        ' left unchanged.
-        If Not Define.gintTeach > 0 Then Exit Sub
+        ' left unchanged. Enabled is restored before the early exit too.
+        If Not Define.gintTeach > 0 Then comb1.Enabled = enbFlag : Exit Sub
         For kk = 1 To Define.gintTeach
             If kk = 1 Then
                 ' The first teacher's group is added even when it is blank, so fin = 1 can mean
@@ -158,7 +158,7 @@ Partial Module MainAndSub
         comb1.Items.Clear()
         comb1.Items.Insert(0, "")
         fin = 0
-        If Not Define.gintLesson > 0 Then Exit Sub
+        If Not Define.gintLesson > 0 Then comb1.Enabled = enbFlag : Exit Sub
         For kk = 1 To Define.gintLesson
             If kk = 1 Then
                 ' Same rules as sComb1Set, applied to the lesson list.
@@ -359,7 +359,7 @@ Partial Module MainAndSub
         comb3.Items.Clear()
         comb3.Items.Insert(0, "")
         fin = 0
-        If Not Define.gintTeach > 0 Then Exit Sub
+        If Not Define.gintTeach > 0 Then comb3.Enabled = enbFlag : Exit Sub
         For kk = 1 To Define.gintTeach
             If kk = 1 Then
                 comb3.Items.Insert(1, Trim(Define.Teach(kk).strZoku4))

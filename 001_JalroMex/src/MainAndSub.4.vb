@@ -693,11 +693,14 @@ Partial Module MainAndSub
 
 
 		' The resource icon is scaled to the default cursor size before it is turned into an icon
-		' handle for the new Cursor.
+		' handle for the new Cursor. The handle is a copy, so the drawing and bitmap are freed.
 		CURico = My.Resources._2004point3
 		cursorImage = New Bitmap(Cursors.Default.Size.Width, Cursors.Default.Size.Height)
-		Graphics.FromImage(cursorImage).DrawImage(CURico.ToBitmap, 0, 0, Cursors.Default.Size.Width, Cursors.Default.Size.Height)
+		Using g As Graphics = Graphics.FromImage(cursorImage)
+			g.DrawImage(CURico.ToBitmap, 0, 0, Cursors.Default.Size.Width, Cursors.Default.Size.Height)
+		End Using
 		CurBring = New Cursor(cursorImage.GetHicon)
+		cursorImage.Dispose()
 
 
 	End Sub

@@ -24,8 +24,13 @@ Partial Module MainAndSub
             ' temporary file. Otherwise the stored path is returned unchanged.
             If TempFileN = "" OrElse File.Exists(TempFileN) = False Then
                 ' GetTempFileName creates an empty file on disk and returns its full path, so the
-                ' file already exists when the caller receives the name.
-                TempFileN = Path.GetTempFileName()
+                ' file already exists when the caller receives the name. It throws when it cannot
+                ' (the temp folder full or not writable); the name is then left empty.
+                Try
+                    TempFileN = Path.GetTempFileName()
+                Catch
+                    TempFileN = ""
+                End Try
                 ' Second way to get a temporary file, used when the name above is empty or "0": an
                 ' empty file with a random name in a fixed subfolder of the user's temp folder.
                 If TempFileN = "" OrElse TempFileN = "0" Then
@@ -272,8 +277,10 @@ Partial Module MainAndSub
                 MdiParentForm.Instance.CmnDialogSave.OverwritePrompt = True
 
                 ' Only the save dialog is shown in this case, and the .bmp filter and DefaultExt
-                ' are set on it alone.
+                ' are set on it alone. The chosen name goes to the open dialog, which the end of
+                ' the function splits.
                 If MdiParentForm.Instance.CmnDialogSave.ShowDialog(MdiParentForm.Instance) <> Windows.Forms.DialogResult.Cancel Then
+                    MdiParentForm.Instance.CmnDialogOpen.FileName = MdiParentForm.Instance.CmnDialogSave.FileName
                     fstrGetPathName = MdiParentForm.Instance.CmnDialogSave.FileName
                 Else
                     fstrGetPathName = ""
@@ -291,9 +298,10 @@ Partial Module MainAndSub
                 MdiParentForm.Instance.CmnDialogOpen.CheckFileExists = True
                 MdiParentForm.Instance.CmnDialogOpen.CheckPathExists = True
                 MdiParentForm.Instance.CmnDialogOpen.ShowReadOnly = False
-                MdiParentForm.Instance.CmnDialogOpen.ShowDialog()
-                MdiParentForm.Instance.CmnDialogSave.FileName = MdiParentForm.Instance.CmnDialogOpen.FileName
-                fstrGetPathName = MdiParentForm.Instance.CmnDialogOpen.FileName
+                If MdiParentForm.Instance.CmnDialogOpen.ShowDialog() <> Windows.Forms.DialogResult.Cancel Then
+                    MdiParentForm.Instance.CmnDialogSave.FileName = MdiParentForm.Instance.CmnDialogOpen.FileName
+                    fstrGetPathName = MdiParentForm.Instance.CmnDialogOpen.FileName
+                End If
 
             Case 14 '時間割データファイル名を連結指定
                 MdiParentForm.Instance.CmnDialogOpen.Title = "連結する時間割データファイル名を指定（入力）"
@@ -305,9 +313,10 @@ Partial Module MainAndSub
                 MdiParentForm.Instance.CmnDialogOpen.CheckFileExists = True
                 MdiParentForm.Instance.CmnDialogOpen.CheckPathExists = True
                 MdiParentForm.Instance.CmnDialogOpen.ShowReadOnly = False
-                MdiParentForm.Instance.CmnDialogOpen.ShowDialog()
-                MdiParentForm.Instance.CmnDialogSave.FileName = MdiParentForm.Instance.CmnDialogOpen.FileName
-                fstrGetPathName = MdiParentForm.Instance.CmnDialogOpen.FileName
+                If MdiParentForm.Instance.CmnDialogOpen.ShowDialog() <> Windows.Forms.DialogResult.Cancel Then
+                    MdiParentForm.Instance.CmnDialogSave.FileName = MdiParentForm.Instance.CmnDialogOpen.FileName
+                    fstrGetPathName = MdiParentForm.Instance.CmnDialogOpen.FileName
+                End If
             Case -2
                 MdiParentForm.Instance.CmnDialogOpen.Title = "出力先のファイル名を指定"
                 MdiParentForm.Instance.CmnDialogSave.Title = "出力先のファイル名を指定"
@@ -478,8 +487,10 @@ Partial Module MainAndSub
                 MdiParentForm.Instance.CmnDialogOpen.CheckPathExists = True
                 MdiParentForm.Instance.CmnDialogSave.OverwritePrompt = True
 
-                MdiParentForm.Instance.CmnDialogSave.ShowDialog()
-                fstrGetPathName = MdiParentForm.Instance.CmnDialogSave.FileName
+                If MdiParentForm.Instance.CmnDialogSave.ShowDialog() <> Windows.Forms.DialogResult.Cancel Then
+                    MdiParentForm.Instance.CmnDialogOpen.FileName = MdiParentForm.Instance.CmnDialogSave.FileName
+                    fstrGetPathName = MdiParentForm.Instance.CmnDialogOpen.FileName
+                End If
 
             Case -16
                 MdiParentForm.Instance.CmnDialogOpen.Title = "出力先のHTMLファイル名を指定"

@@ -344,9 +344,9 @@ Partial Module MainAndSub
         If gintTeach > 0 Then
 
             For I = 1 To gintTeach
-                ' This is reset to 0 first so the lookup index stays within the table after
-                ' classes were removed.
-                If Teach(I).intRoom > gintClass Then
+                ' A number past the table is reset to 0 first so the lookup index stays within
+                ' it. An old number of a class that moved up is looked up like the others.
+                If Teach(I).intRoom > UBound(TranTBL) Then
                     sItteT(I)
                     Teach(I).intRoom = 0
                 End If
@@ -428,9 +428,9 @@ Partial Module MainAndSub
         If gintClass > 0 Then
 
             For I = 1 To gintClass
-                ' Rooms past the current count are cleared instead of looked up, which keeps the
-                ' index within TranTBL.
-                If Class_Renamed(I).intRoom > gintRoom Then
+                ' Rooms past TranTBL are cleared instead of looked up, which keeps the index
+                ' within it.
+                If Class_Renamed(I).intRoom > UBound(TranTBL) Then
                     Class_Renamed(I).intRoom = 0
                 Else
                     Class_Renamed(I).intRoom = TranTBL(Class_Renamed(I).intRoom)
@@ -442,7 +442,7 @@ Partial Module MainAndSub
         If gintLesson > 0 Then
 
             For I = 1 To gintLesson
-                If Lesson(I).intRoom > gintRoom Then
+                If Lesson(I).intRoom > UBound(TranTBL) Then
                     Lesson(I).intRoom = 0
                 Else
                     Lesson(I).intRoom = TranTBL(Lesson(I).intRoom)

@@ -54,9 +54,10 @@ Partial Module MainAndSub
                             ' here. Choice entries (intHOPT above 29) are left for ReNumSJyugyo,
                             ' and an entry with exactly 29 is remapped by neither routine.
                             If InClass2020(j).DDHH(i)(k).IntNKJH_AR(j2).intHOPT < 29 Then
-                                ' A number above LastSessionIndex is cleared instead of looked up.
-                                ' It is then dropped by the compaction below.
-                                If InClass2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum <= LastSessionIndex Then
+                                ' A number past TranTBL, which also covers old numbers above
+                                ' LastSessionIndex, is cleared instead of looked up. It is then
+                                ' dropped by the compaction below.
+                                If InClass2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum <= UBound(TranTBL) Then
                                     InClass2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum = TranTBL(InClass2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum)
                                 Else
                                     InClass2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum = 0
@@ -99,7 +100,7 @@ Partial Module MainAndSub
 
                         For j2 = 1 To InRoom2020(j).DDHH(i)(k).IntNumZero
                             If InRoom2020(j).DDHH(i)(k).IntNKJH_AR(j2).intHOPT < 29 Then
-                                If InRoom2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum <= LastSessionIndex Then
+                                If InRoom2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum <= UBound(TranTBL) Then
                                     InRoom2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum = TranTBL(InRoom2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum)
                                 Else
                                     InRoom2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum = 0
@@ -130,7 +131,7 @@ Partial Module MainAndSub
 
                         For j2 = 1 To InLesson2020(j).DDHH(i)(k).IntNumZero
                             If InLesson2020(j).DDHH(i)(k).IntNKJH_AR(j2).intHOPT < 29 Then
-                                If InLesson2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum <= LastSessionIndex Then
+                                If InLesson2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum <= UBound(TranTBL) Then
                                     InLesson2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum = TranTBL(InLesson2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum)
                                 Else
                                     InLesson2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum = 0
@@ -160,7 +161,7 @@ Partial Module MainAndSub
 
                         For j2 = 1 To InTeach2020(j).DDHH(i)(k).IntNumZero
                             If InTeach2020(j).DDHH(i)(k).IntNKJH_AR(j2).intHOPT < 29 Then
-                                If InTeach2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum <= LastSessionIndex Then
+                                If InTeach2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum <= UBound(TranTBL) Then
                                     InTeach2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum = TranTBL(InTeach2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum)
                                 Else
                                     InTeach2020(j).DDHH(i)(k).IntNKJH_AR(j2).intNum = 0

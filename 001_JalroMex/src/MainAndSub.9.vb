@@ -499,9 +499,11 @@ Partial Module MainAndSub
         Dim strBookN As String
         Dim strBookC As String
 
-        ' InClass2020 is resized to 1 on every call, not only when gintClass is 0.
-        ReDim InClass2020(1)
-        InitTbINand2(InClass2020)
+        ' With no classes yet, InClass2020 starts afresh; existing classes keep their grids.
+        If gintClass = 0 Then
+            ReDim InClass2020(1)
+            InitTbINand2(InClass2020)
+        End If
 
         '------------------✳✳✳✳
         'ROOM

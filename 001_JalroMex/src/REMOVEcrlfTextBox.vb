@@ -5,9 +5,10 @@ Public Class REMOVEcrlfTextBox
         TxtChk = Me.Text.ToString
         Try
             If TxtChk.Contains(vbCr) OrElse TxtChk.Contains(vbLf) Then
-                ' Setting Text runs this handler again. The second pass finds no line break, so it
-                ' stops there.
+                ' Setting Text runs this handler again. The second pass finds no line break and
+                ' deals with commas and the base handler on the new text, so this pass ends here.
                 Me.Text = TxtChk.Replace(vbCr, "").Replace(vbLf, "").Replace("""", "")
+                Exit Sub
             End If
 
             If Me.Parent IsNot Nothing AndAlso TxtChk.Contains(",") Then
@@ -45,7 +46,8 @@ Public Class REMOVEcrlfTextBox
         Catch ex As Exception
 
         End Try
-        ' Exceptions above are swallowed, so the base handler always runs.
+        ' Exceptions above are swallowed, so the base handler always runs (for a text with line
+        ' breaks, in the pass that the new text starts).
         MyBase.OnTextChanged(e)
     End Sub
     Public Sub ForceLeave()

@@ -10,13 +10,14 @@ Module basCommon
     Public gintMOUSE_DEFAULT As Cursor = Cursors.Default
 
     ''' <summary>
-    ''' Returns False for an empty path, or when the folder or file is missing.
+    ''' Returns False for an empty path, or when the folder or file is missing. A bare file name
+    ''' is looked for in the current folder.
     ''' </summary>
     Public Function FileExists(strPathName As String) As Boolean
         If strPathName <> "" Then
         Dim DirTest As String
             DirTest = System.IO.Path.GetDirectoryName(strPathName)
-            If System.IO.Directory.Exists(DirTest) = True Then
+            If DirTest = "" OrElse System.IO.Directory.Exists(DirTest) = True Then
                 If System.IO.File.Exists(strPathName) Then
                     Return True
                 End If
@@ -65,7 +66,7 @@ Module basCommon
     Public Function strUnQuoteString(strQuotedString As String)
         strQuotedString = Trim(strQuotedString)
         If Mid$(strQuotedString, 1, 1) = gstrQUOTE Then
-            If Right$(strQuotedString, 1) = gstrQUOTE Then
+            If Len(strQuotedString) > 1 AndAlso Right$(strQuotedString, 1) = gstrQUOTE Then
                 strQuotedString = Mid$(strQuotedString, 2, Len(strQuotedString) - 2)
             End If
         End If

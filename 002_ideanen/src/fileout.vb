@@ -42,7 +42,9 @@ Module fileout
         If frmMsg.Pict1.Image Is Nothing Then frmMsg.Pict1.Image = New Bitmap(frmMsg.Pict1.ClientRectangle.Width, frmMsg.Pict1.ClientRectangle.Height)
         ic = ic + 1
         If ic > 8 Then ic = 0
-        frmMsg.ImageList1.Draw(Graphics.FromImage(frmMsg.Pict1.Image), 0, 0, ic)
+        Using g As Graphics = Graphics.FromImage(frmMsg.Pict1.Image)
+            frmMsg.ImageList1.Draw(g, 0, 0, ic)
+        End Using
         frmMsg.Refresh()
     End Sub
 
@@ -64,7 +66,8 @@ Module fileout
                 fmdiSt.cdlgMdiOpen.CheckPathExists = True
                 fmdiSt.cdlgMdiOpen.ShowReadOnly = False
                 On Error GoTo subGetPathNameError
-                fmdiSt.cdlgMdiOpen.ShowDialog()
+                ' Cancel jumps to the error label, so the caller gets an empty string.
+                If fmdiSt.cdlgMdiOpen.ShowDialog() = Windows.Forms.DialogResult.Cancel Then GoTo subGetPathNameError
                 ' Both dialogs are kept on the same file name, so whichever one opens next starts
                 ' from this file.
                 fmdiSt.cdlgMdiSave.FileName = fmdiSt.cdlgMdiOpen.FileName

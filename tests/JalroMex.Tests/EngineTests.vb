@@ -153,7 +153,10 @@ Public Class EngineTests
         Assert.Equal("2A", Class_Renamed(6).strName2)
         Assert.Equal("２年", Class_Renamed(6).strZoku1)
         Assert.Equal(6, Class_Renamed(6).intRoom)
+        Place(Sessions(AddJ(1, 1, 1, 1, 1)), 1, 1, 1)
+        sJSSETALL(False)
         subMakeClassRoomTK(0, 1, "年", 1, 0, False, False)
+        Assert.Equal(1, Cell(InClass2020, 1, 1, 1).IntNumZero)
         Assert.Equal(13, gintClass)
         Assert.Equal("M１年", Class_Renamed(8).strName)
         Assert.Equal("高３年", Class_Renamed(13).strZoku1)
@@ -198,6 +201,7 @@ Public Class EngineTests
         Dim j1 = AddJ(1, 1, 1, 1, 1), j2 = AddJ(2, 2, 1, 2, 1), j3 = AddJ(3, 3, 1, 3, 1)
         Place(Sessions(j3), 1, 2, 2)
         sJSSETALL(False)
+        Teach(3).intRoom = 3
         popCINDEX = 3
         CopyClass(False)
         Assert.Equal("１年３", popClass.strName)
@@ -213,6 +217,7 @@ Public Class EngineTests
         Assert.Equal(0, Sessions(j2).CRLT(0).intC)
         Assert.Equal(2, Sessions(j3).CRLT(0).intC)
         Assert.Equal(j3, Cell(InClass2020, 2, 2, 2).IntNKJH_AR(1).intNum)
+        Assert.Equal(2, Teach(3).intRoom)
         frmClassA.Instance.Close()
     End Sub
 
@@ -549,6 +554,11 @@ Public Class EngineTests
         Assert.Equal({11, 12, 13, 10}, Array.ConvertAll(Sessions(j2).intNKJH, Function(x) x.intHOPT).Skip(1).Take(4).ToArray)
         sCountKOMA()
         Assert.Equal(4, gintKOMA)
+        Dim j3 = AddJ(1, 1, 1, 1, 4)
+        Sessions(j3).intNKJH(3).intJnum = 2 : Sessions(j3).intNKJH(4).intJnum = 3
+        JJ = j3 : Jn = 2
+        fJSplit(JJ, Jn)
+        Assert.Equal({1, 2}, {Sessions(j3).intNKJH(1).intJnum, Sessions(j3).intNKJH(2).intJnum})
     End Sub
 
     <Fact>
@@ -624,10 +634,16 @@ Public Class EngineTests
         sComb2Set(cb, Nothing)
         Assert.Equal(0, cb.SelectedIndex)
         Assert.Equal(23, fSTRNW("AB", 30).Length)
-        gintTeach = 0 : tip.Text = "t"
+        gintTeach = 0 : gintLesson = 0 : tip.Text = "t"
         sComb1Set(cb, "")
         Assert.Equal(1, cb.Items.Count)
         Assert.Equal("t", tip.Text)
+        ' an empty list leaves each box usable
+        Assert.True(cb.Enabled)
+        sComb1LSNSet(cb, "")
+        Assert.True(cb.Enabled)
+        sComb3Set(cb, "")
+        Assert.True(cb.Enabled)
         f.Dispose()
     End Sub
 

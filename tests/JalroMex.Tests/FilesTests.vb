@@ -173,6 +173,13 @@ Public Class FilesTests
         MdiParentForm.Instance.CmnDialogOpen.FileName = "/d/e/f.ide"
         Assert.Equal("", fstrGetPathName(5, "q.ide"))
         Assert.Equal({"/d/e/", "f.ide"}, {gstrGetPath, gstrGetFile})
+        ' a cancelled merge, join or split-output dialog gives no name
+        MdiParentForm.Instance.CmnDialogSave.FileName = "old.idex"
+        For Each code In {13, 14, -12}
+            Dim got As String = Nothing
+            MsgBoxes.AnswerFileDialog("", Sub() got = fstrGetPathName(code, "x.ide"))
+            Assert.Equal("", got)
+        Next
         Dim p As String = "", f As String = ""
         SeparatePathAndFile("C:\a\b.idex", p, f)
         Assert.Equal({"C:\a\", "b.idex"}, {p, f})

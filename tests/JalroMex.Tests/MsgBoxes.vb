@@ -25,4 +25,26 @@ Friend Module MsgBoxes
         End Try
         Return shown
     End Function
+
+    ' The file dialog (Mono's own) is answered from a timer, as a user would: a file name typed
+    ' in and Save/Open pressed, or Cancel pressed when the answer is empty.
+    Public Sub AnswerFileDialog(ByVal answer As String, ByVal action As Action)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms
+                                   If f.GetType.Name = "DialogForm" Then
+                                       Dim buttons = f.Controls.OfType(Of Button).Where(Function(b) b.Text <> "Help")
+                                       f.Controls.OfType(Of ComboBox).Where(Function(c) c.GetType Is GetType(ComboBox))(1).Text = answer
+                                       If answer = "" Then buttons.First(Function(b) b.Text = "Cancel").PerformClick() Else buttons.First(Function(b) b.Text <> "Cancel").PerformClick()
+                                       Exit For
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            action()
+        Finally
+            t.Stop()
+        End Try
+    End Sub
 End Module

@@ -31,28 +31,6 @@ Public Class FileoutTests
         End Try
     End Sub
 
-    ' The file dialog (Mono's own) is answered from a timer, as a user would: a file name typed
-    ' in and Save/Open pressed, or Cancel pressed when the answer is empty.
-    Private Sub AnswerFileDialog(ByVal answer As String, ByVal action As Action)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms
-                                   If f.GetType.Name = "DialogForm" Then
-                                       Dim buttons = f.Controls.OfType(Of Button).Where(Function(b) b.Text <> "Help")
-                                       f.Controls.OfType(Of ComboBox).Where(Function(c) c.GetType Is GetType(ComboBox))(1).Text = answer
-                                       If answer = "" Then buttons.First(Function(b) b.Text = "Cancel").PerformClick() Else buttons.First(Function(b) b.Text <> "Cancel").PerformClick()
-                                       Exit For
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            action()
-        Finally
-            t.Stop()
-        End Try
-    End Sub
-
     <Fact>
     Public Sub PrintFileNameIsEmptyWhenTheDialogIsCancelled()
         Dim target As String = Path.Combine(Path.GetTempPath(), "out.txt")
@@ -70,6 +48,8 @@ Public Class FileoutTests
         Dim chosen As String = Nothing
         AnswerFileDialog(Path.Combine(v3, "CLASS001"), Sub() chosen = fstrGetPathName(gconstFileoutTypeV3))
         Assert.Equal(v3 & "/", chosen)
+        AnswerFileDialog("", Sub() chosen = fstrGetPathName(gconstFileoutTypeV3))
+        Assert.Equal("", chosen)
     End Sub
 
     <Fact>
