@@ -14,8 +14,8 @@ Public Class IddTests
         File.Copy(OldIdd, abc, True)
         subInitTBL()
         MsgBoxes.Answer(Sub() fintOpenFile(abc))
-        Dim shown = MsgBoxes.Answer(Sub() MdiParentForm.Instance.menuSaveAs.PerformClick(), DialogResult.Cancel, "DialogForm")
-        Assert.Equal({"出力先のファイル名を指定"}, shown)
+        Dim shown = MsgBoxes.AnswerFileDialog("", Sub() MdiParentForm.Instance.menuSaveAs.PerformClick())
+        Assert.Equal("出力先のファイル名を指定", shown(0))
         Assert.Equal(Path.ChangeExtension(abc, ".ide"), MdiParentForm.Instance.CmnDialogSave.FileName)
     End Sub
 

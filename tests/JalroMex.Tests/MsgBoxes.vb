@@ -27,12 +27,15 @@ Friend Module MsgBoxes
     End Function
 
     ' The file dialog (Mono's own) is answered from a timer, as a user would: a file name typed
-    ' in and Save/Open pressed, or Cancel pressed when the answer is empty.
-    Public Sub AnswerFileDialog(ByVal answer As String, ByVal action As Action)
+    ' in and Save/Open pressed, or Cancel pressed when the answer is empty. A dialog object that
+    ' is shown again keeps its last result, so the buttons are pressed, and the titles are kept.
+    Public Function AnswerFileDialog(ByVal answer As String, ByVal action As Action) As List(Of String)
+        Dim shown As New List(Of String)
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms
                                    If f.GetType.Name = "DialogForm" Then
+                                       shown.Add(f.Text)
                                        Dim buttons = f.Controls.OfType(Of Button).Where(Function(b) b.Text <> "Help")
                                        f.Controls.OfType(Of ComboBox).Where(Function(c) c.GetType Is GetType(ComboBox))(1).Text = answer
                                        If answer = "" Then buttons.First(Function(b) b.Text = "Cancel").PerformClick() Else buttons.First(Function(b) b.Text <> "Cancel").PerformClick()
@@ -46,5 +49,6 @@ Friend Module MsgBoxes
         Finally
             t.Stop()
         End Try
-    End Sub
+        Return shown
+    End Function
 End Module
