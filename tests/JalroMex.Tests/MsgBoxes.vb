@@ -6,23 +6,16 @@
 Friend Module MsgBoxes
     Public Function Answer(ByVal action As Action, Optional ByVal reply As DialogResult = DialogResult.OK, Optional ByVal formType As String = "MessageBoxForm") As List(Of String)
         Dim shown As New List(Of String)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms
-                                   If f.GetType.Name = formType AndAlso f.DialogResult = DialogResult.None Then
-                                       Dim text = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                       shown.Add(If(text Is Nothing, f.Text, text.GetValue(f)))
-                                       f.DialogResult = reply
-                                       Exit For
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            action()
-        Finally
-            t.Stop()
-        End Try
+        WhileTicking(Sub()
+                For Each f As Form In Application.OpenForms
+                    If f.GetType.Name = formType AndAlso f.DialogResult = DialogResult.None Then
+                        Dim text = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                        shown.Add(If(text Is Nothing, f.Text, text.GetValue(f)))
+                        f.DialogResult = reply
+                        Exit For
+                    End If
+                Next
+            End Sub, action)
         Return shown
     End Function
 
@@ -31,24 +24,29 @@ Friend Module MsgBoxes
     ' is shown again keeps its last result, so the buttons are pressed, and the titles are kept.
     Public Function AnswerFileDialog(ByVal answer As String, ByVal action As Action) As List(Of String)
         Dim shown As New List(Of String)
+        WhileTicking(Sub()
+                For Each f As Form In Application.OpenForms
+                    If f.GetType.Name = "DialogForm" Then
+                        shown.Add(f.Text)
+                        Dim buttons = f.Controls.OfType(Of Button).Where(Function(b) b.Text <> "Help")
+                        f.Controls.OfType(Of ComboBox).Where(Function(c) c.GetType Is GetType(ComboBox))(1).Text = answer
+                        If answer = "" Then buttons.First(Function(b) b.Text = "Cancel").PerformClick() Else buttons.First(Function(b) b.Text <> "Cancel").PerformClick()
+                        Exit For
+                    End If
+                Next
+            End Sub, action)
+        Return shown
+    End Function
+
+    ' Runs action while tick runs every 50 ms on the UI thread, as the dialogs it answers are shown.
+    Private Sub WhileTicking(ByVal tick As Action, ByVal action As Action)
         Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms
-                                   If f.GetType.Name = "DialogForm" Then
-                                       shown.Add(f.Text)
-                                       Dim buttons = f.Controls.OfType(Of Button).Where(Function(b) b.Text <> "Help")
-                                       f.Controls.OfType(Of ComboBox).Where(Function(c) c.GetType Is GetType(ComboBox))(1).Text = answer
-                                       If answer = "" Then buttons.First(Function(b) b.Text = "Cancel").PerformClick() Else buttons.First(Function(b) b.Text <> "Cancel").PerformClick()
-                                       Exit For
-                                   End If
-                               Next
-                           End Sub
+        AddHandler t.Tick, Sub() tick()
         t.Start()
         Try
             action()
         Finally
             t.Stop()
         End Try
-        Return shown
-    End Function
+    End Sub
 End Module
