@@ -56,7 +56,7 @@ Partial Module MainAndSub
             End If
 
             ' Periods from Jn on are pulled forward by JNflg slots, and their period number drops
-            ' by one, the period that left.
+            ' by JNflg.
             If Jn <= Sessions(JJ).intNKJH(cc).intJnum Then
                 ' Slots run up to 32. When the source slot would be past 32, it is not read and
                 ' the target slot is zeroed instead.
@@ -64,7 +64,7 @@ Partial Module MainAndSub
                     Sessions(JJ).intDnum(cc) = Sessions(JJ).intDnum(cc + JNflg)
                     Sessions(JJ).intHnum(cc) = Sessions(JJ).intHnum(cc + JNflg)
                     Sessions(JJ).intNKJH(cc).intHOPT = Sessions(JJ).intNKJH(cc + JNflg).intHOPT
-                    Sessions(JJ).intNKJH(cc).intJnum = Sessions(JJ).intNKJH(cc + JNflg).intJnum - 1
+                    Sessions(JJ).intNKJH(cc).intJnum = Sessions(JJ).intNKJH(cc + JNflg).intJnum - JNflg
                 Else
                     Sessions(JJ).intDnum(cc) = 0
                     Sessions(JJ).intHnum(cc) = 0

@@ -555,10 +555,14 @@ Public Class EngineTests
         sCountKOMA()
         Assert.Equal(4, gintKOMA)
         Dim j3 = AddJ(1, 1, 1, 1, 4)
-        Sessions(j3).intNKJH(3).intJnum = 2 : Sessions(j3).intNKJH(4).intJnum = 3
+        Sessions(j3).intNKJH(3).intJnum = 2
+        sCountKOMA()
+        Dim counts = {gintKOMA, gintNOKORI}
         JJ = j3 : Jn = 2
         fJSplit(JJ, Jn)
         Assert.Equal({1, 2}, {Sessions(j3).intNKJH(1).intJnum, Sessions(j3).intNKJH(2).intJnum})
+        sCountKOMA()
+        Assert.Equal(counts, {gintKOMA, gintNOKORI})
     End Sub
 
     <Fact>
