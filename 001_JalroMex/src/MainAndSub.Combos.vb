@@ -2,17 +2,17 @@ Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Partial Module MainAndSub
-    Dim ReserveFlagOne As Boolean
-    Dim ReserveFlagTwo As Boolean
+    Dim PaintALLnMeFLG As Boolean
+    Dim EnableALLnMeFLG As Boolean
     Sub sfrmPaintALLnMe(ByRef Meform As Form, Optional ByVal nobring As Boolean = False)
         Dim mdform As Object
-        ' ReserveFlagOne blocks re-entry while the loop runs, so a repaint that calls back here
+        ' PaintALLnMeFLG blocks re-entry while the loop runs, so a repaint that calls back here
         ' returns at once instead of recursing.
-        If ReserveFlagOne = True Then Exit Sub
+        If PaintALLnMeFLG = True Then Exit Sub
         ' This turns off any active error handler, so an error raised while repainting a child
         ' goes to the caller.
         On Error GoTo 0
-        ReserveFlagOne = True
+        PaintALLnMeFLG = True
         ' Comparison is by Name, so any other child that shares Meform's Name is skipped too.
         For Each mdform In MdiParentForm.Instance.MdiChildren
             If mdform.Name <> Meform.Name Then
@@ -21,22 +21,22 @@ Partial Module MainAndSub
         Next
         ' The flag is cleared before BringToFront, so a call that BringToFront triggers is not
         ' blocked.
-        ReserveFlagOne = False
+        PaintALLnMeFLG = False
         If nobring = False Then Call Meform.BringToFront()
     End Sub
     Sub sfrmEnableALLnMe(ByRef Meform As Form, ByRef BTorF As Boolean)
         Dim mdform As Object
-        ' ReserveFlagTwo blocks re-entry while the children are being enabled or disabled. BTorF
+        ' EnableALLnMeFLG blocks re-entry while the children are being enabled or disabled. BTorF
         ' is only read.
-        If ReserveFlagTwo = True Then Exit Sub
-        ReserveFlagTwo = True
+        If EnableALLnMeFLG = True Then Exit Sub
+        EnableALLnMeFLG = True
         For Each mdform In MdiParentForm.Instance.MdiChildren
             If mdform.Name <> Meform.Name Then
                 mdform.Enabled = BTorF
             End If
         Next
         Call Meform.BringToFront()
-        ReserveFlagTwo = False
+        EnableALLnMeFLG = False
     End Sub
     Sub sfrmPaintCRLT(ByRef jyuCRLT As Define.TblAllJYUGYO)
         Dim mform As Object

@@ -535,7 +535,7 @@ Partial Module MainAndSub
             '拡張子で分けたときにファイルルート内容を一度リセットすることを止める　2020 08 08
             SeparatePathAndFile(MdiParentForm.Instance.CmnDialogOpen.FileName, gstrGetPath, gstrGetFile)
 
-        Catch bpe As Exception
+        Catch ex As Exception
             ' CurDir gives the current directory, so callers still get a usable folder even though
             ' the result is empty.
             gstrGetPath = CurDir()

@@ -98,21 +98,21 @@ Partial Module MainAndSub
     End Sub
 
     '最近扱ったファイルを削除
-    Sub subCutRecentFiles(ByRef sAddFile As String)
+    Sub subCutRecentFiles(ByRef sCutFile As String)
         On Error Resume Next
         Dim cnt As Short
         Dim sFile1, sFile2 As String
         giRecentNumber = VB.GetSetting("jalroMexT", "Recent", "Num", CType(0, String))
         giRecentNumMAX = VB.GetSetting("jalroMexT", "Recent", "Max", CType(12, String))
 
-        If sAddFile = "" Then
+        If sCutFile = "" Then
             Exit Sub
         End If
-        If MsgBox(sAddFile & "を最近扱ったファイルリストから削除しますか", MsgBoxStyle.YesNo, "削除の確認") = MsgBoxResult.No Then
+        If MsgBox(sCutFile & "を最近扱ったファイルリストから削除しますか", MsgBoxStyle.YesNo, "削除の確認") = MsgBoxResult.No Then
             Exit Sub
         End If
         '自動的にロードする項目ならクリア
-        If sAddFile = VB.GetSetting("jalroMexT", "USER", "LastFile", "") Then
+        If sCutFile = VB.GetSetting("jalroMexT", "USER", "LastFile", "") Then
             VB.SaveSetting("jalroMexT", "USER", "LastFile", "")
             gstrLastFile = ""
         End If
@@ -130,7 +130,7 @@ Partial Module MainAndSub
             VB.SaveSetting("jalroMexT", "Recent", CStr(giRecentNumber), "")
             giRecentNumber = giRecentNumber - 1
             For cnt = giRecentNumber To 1 Step -1
-                If sFile1 = sAddFile Then
+                If sFile1 = sCutFile Then
                     Exit For
                 End If
                 sFile2 = VB.GetSetting("jalroMexT", "Recent", CType(cnt, String), "")

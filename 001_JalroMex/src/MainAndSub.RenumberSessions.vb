@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.Runtime.InteropServices
 Partial Module MainAndSub
 
     Public Sub ReNumJyugyo()
@@ -10,17 +9,15 @@ Partial Module MainAndSub
         Dim k As Integer
         Dim j2 As Integer
         Dim NKJH_JJ(20) As Integer
-        Dim qai As Integer
+        Dim intMaxNum As Integer
         Dim nzero As Integer
         Dim RsvDAME As Integer
-        Dim iKeepItteFlg As Integer
         ' gintDAME is held at 1 while the grids are rewritten. It is restored before the sJSSETALL
         ' calls, so those calls run with the caller's value.
         RsvDAME = gintDAME
         gintDAME = 1
         If BackFLG = 0 Then
-            iKeepItteFlg = 0
-            sItteJ(iKeepItteFlg)
+            sItteJ(0)
         End If
 
         ' TranTBL maps an old number to its new position. For example, with Sessions(1).intNum = 5
@@ -28,13 +25,13 @@ Partial Module MainAndSub
         ' longer exists keeps the default 0, so references to it become 0 and the compaction below
         ' drops them.
         ReDim TranTBL(LastSessionIndex + 1)
-        qai = LastSessionIndex + 1
+        intMaxNum = LastSessionIndex + 1
         For j = 1 To LastSessionIndex
-            If Sessions(j).intNum > qai Then
-                qai = Sessions(j).intNum
+            If Sessions(j).intNum > intMaxNum Then
+                intMaxNum = Sessions(j).intNum
                 ' An old number can exceed the count, so the table is grown with Preserve. This
                 ' keeps the mappings already written.
-                ReDim Preserve TranTBL(qai + 1)
+                ReDim Preserve TranTBL(intMaxNum + 1)
             End If
             TranTBL(Sessions(j).intNum) = j
             Sessions(j).intNum = j
@@ -205,26 +202,24 @@ Partial Module MainAndSub
         Dim k As Integer
         Dim j2 As Integer
         Dim NKJH_JJ(20) As Integer
-        Dim qai As Integer
+        Dim intMaxNum As Integer
         Dim nzero As Integer
         Dim RsvDAME As Integer
-        Dim iKeepItteFlg As Integer
         RsvDAME = gintDAME
         gintDAME = 1
         If BackFLG = 0 Then
-            iKeepItteFlg = 0
-            sItteS(iKeepItteFlg)
+            sItteS(0)
         End If
 
         ' BintSjyugyo is the number of Sentaku entries to renumber. It sets the initial table size
         ' in the same way LastSessionIndex does for sessions.
         ReDim TranTBL(BintSjyugyo + 1)
 
-        qai = BintSjyugyo + 1
+        intMaxNum = BintSjyugyo + 1
         For j = 1 To BintSjyugyo
-            If Sentaku(j).intNum > qai Then
-                qai = Sentaku(j).intNum
-                ReDim Preserve TranTBL(qai + 1)
+            If Sentaku(j).intNum > intMaxNum Then
+                intMaxNum = Sentaku(j).intNum
+                ReDim Preserve TranTBL(intMaxNum + 1)
             End If
             TranTBL(Sentaku(j).intNum) = j
             Sentaku(j).intNum = j
@@ -362,7 +357,7 @@ Partial Module MainAndSub
     Public Sub ReNumLesson()
         Dim j As Integer
         Dim k As Integer
-        Dim qai As Integer
+        Dim intMaxNum As Integer
         Dim RsvDAME As Integer
         RsvDAME = gintDAME
         gintDAME = 1
@@ -377,11 +372,11 @@ Partial Module MainAndSub
 
         ReDim TranTBL(gintLesson + 1)
         Dim F As Object
-        qai = gintLesson + 1
+        intMaxNum = gintLesson + 1
         For j = 1 To gintLesson
-            If Lesson(j).intNum > qai Then
-                qai = Lesson(j).intNum
-                ReDim Preserve TranTBL(qai + 1)
+            If Lesson(j).intNum > intMaxNum Then
+                intMaxNum = Lesson(j).intNum
+                ReDim Preserve TranTBL(intMaxNum + 1)
             End If
             TranTBL(Lesson(j).intNum) = j
             Lesson(j).intNum = j

@@ -47,8 +47,8 @@ Partial Module MainAndSub
     Public Sub subGuideMES() '初心者用ガイドメッセージ
         If gintGuideFLG = 0 Then Exit Sub
         Dim stat As MsgBoxResult
-        Dim yyy As String
-        yyy = "ガイドメッセージ"
+        Dim strTitle As String
+        strTitle = "ガイドメッセージ"
         ' gintGuideNum cycles from 1 to gintGuideFLG and wraps back to 1 after the last message.
         If gintGuideFLG = gintGuideNum Then
             gintGuideNum = 1
@@ -57,13 +57,13 @@ Partial Module MainAndSub
         End If
 
         If gstrGuideMES(gintGuideNum) = "" Then
-            MsgBox("情報表示を確認して下さい", , yyy)
+            MsgBox("情報表示を確認して下さい", , strTitle)
         Else
             If (gintGuideFLG > gintGuideNum) And (gstrGuideMES(gintGuideNum) <> "") Then
-                yyy = "ガイドメッセージ(続きあり)"
+                strTitle = "ガイドメッセージ(続きあり)"
                 stat = MsgBox(gstrGuideMES(gintGuideNum) & vbCr & _
                               vbCr & "ガイドメッセージが不要な場合は、[設定と表示]-[オプション]-[表示＆その他オプション］で、「初心者用ガイドメッセージを表示する」のチェックを外します", _
-                               , yyy)
+                               , strTitle)
                 ' Each OK shows the next message through recursion, so the depth grows with the
                 ' number of remaining messages.
                 If stat = vbOK Then
@@ -72,7 +72,7 @@ Partial Module MainAndSub
             Else
                 MsgBox(gstrGuideMES(gintGuideNum) & vbCr & _
                        vbCr & "ガイドメッセージが不要な場合は、[設定と表示]-[オプション]-[表示＆その他オプション］で、「初心者用ガイドメッセージを表示する」のチェックを外します", _
-                              , yyy)
+                              , strTitle)
 
                 ' After the last message, gintGuideFLG is set to 0, so later calls return at once.
                 gintGuideFLG = 0
@@ -82,7 +82,7 @@ Partial Module MainAndSub
 
     Public Sub CountTjikan()
         Try
-            Dim ret2 As Integer, i As Integer, j As Integer
+            Dim k As Integer, i As Integer, j As Integer
 
             ' The array is resized before the zero check, so Tjikan always exists with all counts
             ' at 0, even when the early exit is taken.
@@ -90,13 +90,13 @@ Partial Module MainAndSub
             If gintTeach <= 0 Or gintDay <= 0 Or gintHour <= 0 Then Exit Sub
             For i = 1 To gintTeach
                 For j = 1 To gintDay
-                    For ret2 = 1 To gintHour
+                    For k = 1 To gintHour
                         ' Column 1 and column 2 each count one kind of lesson, and column 0 is
                         ' their sum. Codes 2 and 4 are skipped while gintLCNT is nonzero, and
                         ' codes 3 and 4 while gintLSPCNT is nonzero. Example: codes 1,1,2,3 with
                         ' gintLCNT=1 and gintLSPCNT=0 give column 1 = 3, column 2 = 0 and column 0
                         ' = 3.
-                        Select Case PrintSettings.fintLjikanT(InTeach2020(i).DDHH(j)(ret2), i)
+                        Select Case PrintSettings.fintLjikanT(InTeach2020(i).DDHH(j)(k), i)
                             Case 1
                                 Tjikan(i, 1) = Tjikan(i, 1) + 1
                                 Tjikan(i, 0) = Tjikan(i, 0) + 1
@@ -116,7 +116,7 @@ Partial Module MainAndSub
                                     Tjikan(i, 0) = Tjikan(i, 0) + 1
                                 End If
                         End Select
-                    Next ret2
+                    Next k
                 Next j
             Next i
         Catch ex As Exception

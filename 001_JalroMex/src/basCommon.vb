@@ -26,7 +26,7 @@ Module basCommon
         Return False
     End Function
 
-    Private hk As Int32
+    Private intWaitCount As Int32
 
     ''' <summary>
     ''' Calls are counted. Each WaitCursor call adds one and each Default call removes one, never
@@ -35,16 +35,16 @@ Module basCommon
     Public Sub SetMousePtr(ByRef intMousePtr As Cursor)
         Select Case intMousePtr
             Case Cursors.WaitCursor
-                hk += 1
+                intWaitCount += 1
             Case Cursors.Default
-                hk -= 1
-                If hk < 0 Then hk = 0
+                intWaitCount -= 1
+                If intWaitCount < 0 Then intWaitCount = 0
             ' Any other cursor is shown straight away and leaves the count unchanged.
             Case Else
                 Cursor.Current = intMousePtr
                 Exit Sub
         End Select
-        If hk > 0 Then
+        If intWaitCount > 0 Then
             Cursor.Current = Cursors.WaitCursor
         Else
             Cursor.Current = Cursors.Default
