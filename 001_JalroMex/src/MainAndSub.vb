@@ -215,8 +215,8 @@ Partial Module MainAndSub
                     If arguments(1) IsNot Nothing Then
                         If arguments(1) <> "" Then
 
-                            ' On failure, this returns before the edition menus are set
-                            ' and before the main form is made visible.
+                            ' On failure, this returns before the edition menus are set;
+                            ' the message loop in Finally still shows the main form.
                             If fintOpenFile(arguments(1)) <> 0 Then Exit Sub
                         End If
                     End If
@@ -304,7 +304,7 @@ Partial Module MainAndSub
             If VB.LCase(Right$(Trim$(gstrDataFileName), 3)) = "ide" OrElse VB.LCase(Right$(Trim$(gstrDataFileName), 4)) = "idex" Then
 
                 ' On failure, 1 is returned at once, so Main returns before the edition menus are
-                ' set and before the main form is made visible.
+                ' set; its message loop still shows the main form.
                 If funGetIdeFile(gstrDESTPATH) = 0 Then
                     MdiParentForm.Instance.Text = "さくらのＡＩ時間割 2023 Pro 体験版　" & gstrDataFileName
                     Call subPutRecentFiles(gstrDataPathName & gstrDataFileName)
