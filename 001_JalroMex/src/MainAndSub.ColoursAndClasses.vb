@@ -161,7 +161,6 @@ Partial Module MainAndSub
         strP = ""
         ' Run colouring continues from the last group slot rather than restarting at 0. This keeps
         ' run colours from repeating the first group colours until the table wraps.
-        j = j
         For i = 1 To gintLesson
 
             If Lesson(i).lngColor = 0 Then
@@ -220,7 +219,6 @@ Partial Module MainAndSub
         'ブロックの先頭語句で色を設定
 
         strP = ""
-        j = j
         For i = 1 To gintTeach
 
             If Teach(i).lngColor = 0 Then
@@ -557,8 +555,6 @@ Partial Module MainAndSub
                 gintClass = gintClass + 1
                 ReDim Preserve InClass2020(gintClass)
                 InClass2020(gintClass).Initialize()
-                ReDim Preserve InClass2020(gintClass)
-                InClass2020(gintClass).Initialize()
                 ReDim Preserve Class_Renamed(gintClass)
                 Class_Renamed(gintClass).Initialize()
                 'クラス名
@@ -590,8 +586,6 @@ Partial Module MainAndSub
 
                     ReDim Preserve Room(gintRoom)
                     Room(gintRoom).Initialize()
-                    ReDim Preserve InRoom2020(gintRoom)
-                    InRoom2020(gintRoom).Initialize()
                     ReDim Preserve InRoom2020(gintRoom)
                     InRoom2020(gintRoom).Initialize()
 
@@ -647,8 +641,6 @@ Partial Module MainAndSub
                 gintClass = gintClass + 1
                 ReDim Preserve InClass2020(gintClass)
                 InClass2020(gintClass).Initialize()
-                ReDim Preserve InClass2020(gintClass)
-                InClass2020(gintClass).Initialize()
                 ReDim Preserve Class_Renamed(gintClass)
                 Class_Renamed(gintClass).Initialize()
                 'クラス名
@@ -679,8 +671,6 @@ Partial Module MainAndSub
 
                     ReDim Preserve Room(gintRoom)
                     Room(gintRoom).Initialize()
-                    ReDim Preserve InRoom2020(gintRoom)
-                    InRoom2020(gintRoom).Initialize()
                     ReDim Preserve InRoom2020(gintRoom)
                     InRoom2020(gintRoom).Initialize()
 

@@ -19,7 +19,6 @@ Partial Module MainAndSub
         '      なし
         '   ・備考
         '================================================
-        Dim ret As Integer
 
         '※フルパス初期設定
         strGetPath = FullPath
@@ -27,7 +26,7 @@ Partial Module MainAndSub
 
         '※入力文字列が２文字以下になるか、「\」または「/」または「:」に来るまで繰り返し
         While Len(strGetPath) > 2 And _
-              Right(strGetPath, 1) <> "\" And Right(strGetPath, 1) <> "/" And Right(strGetPath, 1) <> ":"
+              Right(strGetPath, 1) <> gstrSEP_DIR And Right(strGetPath, 1) <> gstrSEP_DIRALT And Right(strGetPath, 1) <> gstrSEP_DRIVE
 
             '※ファイル名の先頭に１文字追加
             strGetFile = Right(strGetPath, 1) & strGetFile
@@ -36,13 +35,13 @@ Partial Module MainAndSub
 
         End While
         '※且つ、入力文字(パス)がカレントテーブルルートディレクトリ(ドライブ)でない場合
-        If Right(strGetPath, 1) <> "\" And _
-           Right(strGetPath, 1) <> "/" And _
-           Right(strGetPath, 1) <> ":" Then
+        If Right(strGetPath, 1) <> gstrSEP_DIR And _
+           Right(strGetPath, 1) <> gstrSEP_DIRALT And _
+           Right(strGetPath, 1) <> gstrSEP_DRIVE Then
             '※初期設定では相対パスが設定されるため、絶対パスを取得しなおす
             strGetPath = CurDir()
             '※will be like "C:\dir" not just "C:\"
-            If Right(strGetPath, 1) <> "\" Then strGetPath = strGetPath & "\"
+            If Right(strGetPath, 1) <> gstrSEP_DIR Then strGetPath = strGetPath & gstrSEP_DIR
             '※ファイル名にはFullPathを設定する
             strGetFile = Trim(FullPath)
         End If
@@ -159,7 +158,6 @@ Partial Module MainAndSub
 
         popClass = Class_Renamed(popCINDEX).Clones
         popInClass = InClass2020(popCINDEX).Clones
-        popInClass = InClass2020(popCINDEX).Clones
 
 
         MdiParentForm.Instance.popCCUT.Enabled = True
@@ -185,7 +183,6 @@ Partial Module MainAndSub
                 ' Each slot is passed to sItteC before the next one overwrites it.
                 sItteC(n - 1)
                 Class_Renamed(n - 1) = Class_Renamed(n).Clones
-                InClass2020(n - 1) = InClass2020(n).Clones
                 InClass2020(n - 1) = InClass2020(n).Clones
 
             Next

@@ -1,10 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.Security.Permissions
-
-Imports System.Math
-
 Partial Module MainAndSub
 
     ''' <summary>

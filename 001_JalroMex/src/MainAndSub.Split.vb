@@ -197,8 +197,7 @@ Partial Module MainAndSub
     ''' </summary>
     Sub AddJyuGyoRange(ByVal pJyugyo() As TblAllJYUGYO, popIndexj As Integer)
         Dim p1 As Integer = popIndexj
-        Dim p2 As Integer = p1 + pJyugyo.Length
-        If p2 > Sessions.Length Then
+        If p1 + pJyugyo.Length > Sessions.Length Then
             ' The upper bound p1 + Length leaves one spare slot after the copied range.
             ReDim Preserve Sessions(p1 + pJyugyo.Length)
 

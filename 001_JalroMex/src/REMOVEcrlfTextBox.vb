@@ -2,7 +2,7 @@ Public Class REMOVEcrlfTextBox
     Inherits TextBox
     Protected Overrides Sub OnTextChanged(ByVal e As System.EventArgs)
         Dim TxtChk As String
-        TxtChk = Me.Text.ToString
+        TxtChk = Me.Text
         Try
             If TxtChk.Contains(vbCr) OrElse TxtChk.Contains(vbLf) Then
                 ' Setting Text runs this handler again. The second pass finds no line break and
