@@ -1,6 +1,6 @@
 Imports System.IO
 
-' The start, the saved options and the other jobs of the build issue. Every test begins behind
+' The start, the saved options, presets, menus, help and guide messages. Every test begins behind
 ' the licence check: it calls what Main runs after fiRegCheck.
 Public Class BuildTests
     Private Sub ClearSettings()

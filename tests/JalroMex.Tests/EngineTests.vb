@@ -1,4 +1,4 @@
-' Engine (issue 3): placing, counting, editing and renumbering timetable data (J12, J13, J17-J27).
+' Engine: the child windows, and placing, counting, editing and renumbering timetable data.
 Public Class EngineTests
 
     ' 5 days x 6 hours; classes and rooms 1-3 (１年１..１年３); lessons 数学, ＬＨＲ; teachers 佐藤, 鈴木, 田中.
@@ -71,7 +71,7 @@ Public Class EngineTests
         Return g(n).DDHH(d)(h)
     End Function
 
-    '--- one test per job ---
+    '--- one test per group of routines ---
 
     ' Whether f is still an MDI child, once the closes have been handled.
     Private Shared Function IsOpen(ByVal f As Form) As Boolean
@@ -83,7 +83,7 @@ Public Class EngineTests
     End Function
 
     <Fact>
-    Public Sub J12_ChildWindowsEnableAndClose()
+    Public Sub ChildWindowsEnableAndClose()
         Build()
         MdiParentForm.Instance.Show()
         Dim a = frmClassA.Instance, l = fmLOG.Instance, p = PrnSetT.Instance
@@ -112,8 +112,9 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub J13_RepaintsReachOpenForms()
+    Public Sub RepaintsReachOpenForms()
         Build()
+        MdiParentForm.Instance.Show()
         Dim a = frmClassA.Instance
         a.Show()
         sfrmPaintALL()
@@ -144,7 +145,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub J17_MakeClassesAndRooms()
+    Public Sub MakeClassesAndRooms()
         Build()
         subMakeClassRoom(2, 2, "年", 1, 4, False)
         Assert.Equal(7, gintClass)
@@ -164,7 +165,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub J18_Colours()
+    Public Sub Colours()
         Build()
         Class_Renamed(3).strZoku1 = ""
         Lesson(1).strZoku2 = "理科" : Lesson(2).strZoku2 = "理科"
@@ -182,7 +183,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub J19_HomeroomTeachersAndTooltips()
+    Public Sub HomeroomTeachersAndTooltips()
         Build()
         Teach(1).intRoom = 2 : Teach(3).intRoom = 2
         sTanninSet(2)
@@ -196,7 +197,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub J20_CopyAndDeleteClass()
+    Public Sub CopyAndDeleteClass()
         Build()
         Dim j1 = AddJ(1, 1, 1, 1, 1), j2 = AddJ(2, 2, 1, 2, 1), j3 = AddJ(3, 3, 1, 3, 1)
         Place(Sessions(j3), 1, 2, 2)
@@ -222,7 +223,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub J21_RenumberEveryReference()
+    Public Sub RenumberEveryReference()
         Build()
         Dim j1 = AddJ(1, 1, 1, 1, 1), j2 = AddJ(2, 2, 2, 3, 1)
         Dim s1 = AddS(1, 1, 1, 2, 3)
@@ -261,7 +262,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub J22_RemoveFromSessionsAndElectives()
+    Public Sub RemoveFromSessionsAndElectives()
         Build()
         Dim j1 = AddJ(1, 1, 1, 1, 1), j2 = AddJ(2, 2, 1, 2, 1)
         AddS(1, 1, 1, 1, 1)
@@ -284,7 +285,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub J23_SplitInsertAndHomeroomMove()
+    Public Sub SplitInsertAndHomeroomMove()
         Build()
         Dim j1 = AddJ(1, 1, 1, 1, 3)
         Sessions(j1).intNKJH(3).intJnum = 2
@@ -314,7 +315,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub J24_PlaceCountAndLog()
+    Public Sub PlaceCountAndLog()
         Build()
         Dim j1 = AddJ(1, 1, 1, 1, 3), j2 = AddJ(2, 2, 1, 0, 1)
         Place(Sessions(j1), 1, 1, 1) : Place(Sessions(j1), 3, 2, 3, 20)
@@ -347,7 +348,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub J25_LookupsAndSorts()
+    Public Sub LookupsAndSorts()
         Build()
         Dim j1 = AddJ(3, 3, 1, 1, 1), j2 = AddJ(1, 1, 2, 2, 1), j3 = AddJ(2, 2, 1, 3, 1)
         Dim s1 = AddS(1, 1, 1, 1, 2, 2, 2, 2, 2)
@@ -383,7 +384,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub J26_CombosAndTextHelpers()
+    Public Sub CombosAndTextHelpers()
         Build()
         Teach(1).strZoku2 = "国語" : Teach(2).strZoku2 = "数学" : Teach(3).strZoku2 = "国語"
         Teach(2).strZoku4 = "教務"
@@ -417,7 +418,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub J27_DaysAndHoursAboveNormal()
+    Public Sub DaysAndHoursAboveNormal()
         Build()
         gintDay = 20 : gintHour = 18
         InitDayAndHour()
@@ -433,7 +434,7 @@ Public Class EngineTests
         Assert.Equal(20, gstrDay.GetUpperBound(0))
     End Sub
 
-    '--- rules the jobs rest on ---
+    '--- rules those routines rest on ---
 
     <Fact>
     Public Sub Placing_DemotesUnplacedFixed_AcceptsFlaggedTeacher_WritesBlocks_LiftsElectives()

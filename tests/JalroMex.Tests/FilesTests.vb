@@ -1,6 +1,6 @@
 Imports System.IO
 
-' issue 4: opening and saving timetable files (.ide/.idex), recent files, file-name codes (J4, J5, J7, J8, J15).
+' Opening and saving timetable files (.ide/.idex), recent files, file-name codes.
 Public Class FilesTests
     ' data/sample.idex, written by funPutIdeFile: days 月・火 of hours １・２; classes 1年1組 and 2年1組,
     ' lessons 国語 and 数学, teachers 佐藤 and 鈴木; session 1 (1年1組 国語 佐藤) 2 periods, one at 月１;

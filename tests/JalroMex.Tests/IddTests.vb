@@ -1,6 +1,6 @@
 Imports System.IO
 
-' Importing an old .idd timetable file (J6), and the mask rules it rests on.
+' Importing an old .idd timetable file, and the mask rules it rests on.
 Public Class IddTests
     ' data/old.idd: 5 days (the fifth a Sunday) of 6 hours; classes 1-1 and 1-2, lessons Kokugo and
     ' Rika (room of class 2), teachers Yamada and Sato; elective SenA (2 blocks of 2, the first

@@ -1,4 +1,4 @@
-' issue 7: the session and elective choosers, the support window, the filtering text box.
+' The session and elective choosers, the support window, the filtering text box.
 Public Class ScreensTests
     ' Sessions 1..n as the program makes them, no print flags yet.
     Private Sub SetSessions(ByVal n As Integer)
