@@ -509,10 +509,10 @@ subGetNewFileEnd:
         On Error Resume Next
         SaveSetting(appName:="ideanen", Section:="print", Key:="FontName", Setting:=gstrRFontName)
         SaveSetting(appName:="ideanen", Section:="Print", Key:="FontSize", Setting:=CStr(gintRFontSize))
-        SaveSetting(appName:="ideanen", Section:="Print", Key:="FontBold", Setting:=CStr(gstrRFontBold))
-        SaveSetting(appName:="ideanen", Section:="Print", Key:="FontItalic", Setting:=CStr(gstrRFontItalic))
-        SaveSetting(appName:="ideanen", Section:="Print", Key:="FontStrike", Setting:=CStr(gstrRFontStrike))
-        SaveSetting(appName:="ideanen", Section:="Print", Key:="FontLine", Setting:=CStr(gstrRFontLine))
+        SaveSetting(appName:="ideanen", Section:="Print", Key:="FontBold", Setting:=gstrRFontBold)
+        SaveSetting(appName:="ideanen", Section:="Print", Key:="FontItalic", Setting:=gstrRFontItalic)
+        SaveSetting(appName:="ideanen", Section:="Print", Key:="FontStrike", Setting:=gstrRFontStrike)
+        SaveSetting(appName:="ideanen", Section:="Print", Key:="FontLine", Setting:=gstrRFontLine)
 
         SaveSetting(appName:="ideanen", Section:="Print", Key:="YOffset", Setting:=CStr(gintRPriterTateyo))
         SaveSetting(appName:="ideanen", Section:="Print", Key:="XOffset", Setting:=CStr(gintRPriterYokoyo))

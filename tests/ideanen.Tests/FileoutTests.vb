@@ -1,5 +1,6 @@
-' The jobs of the companion program (module fileout), K1-K6. The tests share its globals and the
-' registry under the throwaway HOME; MsgBoxes (shared with JalroMex.Tests) runs them one at a time.
+' What the companion program does (module fileout): start, file dialogs, reading a data file,
+' settings, help and text helpers. The tests share its globals and the registry under the
+' throwaway HOME; MsgBoxes (shared with JalroMex.Tests) runs them one at a time.
 Public Class FileoutTests
     Private Shared ReadOnly Data As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "data"))
 

@@ -1,4 +1,4 @@
-' K3 for .ide/.idex: tests/JalroMex.Tests/data/sample.idex was written by the timetable program's
+' Reading .ide/.idex: tests/JalroMex.Tests/data/sample.idex was written by the timetable program's
 ' save routine (JalroMex funPutIdeFile): days 月・火 of 2
 ' hours, 2 classes, 2 lessons, 2 teachers (the second not on 火１), session 1 with one period at
 ' 月１ and one not placed, session 2 at 火２, elective 選択A at 月２ for both classes.
