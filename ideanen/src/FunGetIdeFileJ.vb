@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Module basIdeFileJ
-    '時間割データ（.ide/.idex、001_JalroMex の funPutIdeFile が書く形式）を作業用の表に読み込む
+    '時間割データ（.ide/.idex、JalroMex の funPutIdeFile が書く形式）を作業用の表に読み込む
     '  クラス・科目・先生は1番から（0番のクラスの表は学校の基本表）、コマは授業の続きごとに１件
     '  表は12日×8時限＝96文字（"1":置ける "0":置けない、選択授業は置いた時間が"S"）。読めたら0
 

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Partial Module MainAndSub
-    '以前の形式（.idd）の時間割データ（002_ideanen の subGetNewFile と同じ並び）
+    '以前の形式（.idd）の時間割データ（ideanen の subGetNewFile と同じ並び）
     '  見出し  0, 結果, 時限数, 日数, コマ数, 残り, 文字列, クラス数, 科目数, 先生数, 授業数, 選択授業数, 試行, オプション
     '          科目オプション 20組、曜日（0:月～6:日）6組、見出し文字列
     '  クラス  0番（学校の基本表）から：名前, 96文字の表, 番号, 予備, 数
